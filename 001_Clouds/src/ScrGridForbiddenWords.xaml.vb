@@ -1,0 +1,29 @@
+Imports System
+Imports Crm
+Imports UserControls
+Partial Public Class ScrForbiddenWordsGrid
+    Inherits System.Windows.Window
+    Dim foo As System.Speech.Synthesis.SpeechSynthesizer
+    Private Sub Window1_Loaded(ByVal sender As Object, ByVal e As System.Windows.RoutedEventArgs) Handles Window1.Loaded
+
+    End Sub
+    Public Sub New()
+
+        ' Dit aanroep is vereist voor de Windows-vormontwerper.
+        Me.InitializeComponent()
+
+        ' Voeg eventuele initialisaties na de InitializeComponent()-aanroep toe.
+        Dim ClsSrv As New ClsForbiddenWords
+        ' The source is set before BindData, and the first row is selected only after binding,
+        ' when rows exist.
+        DataGridForbiddenWords.ForbiddenWords = ClsSrv
+        DataGridForbiddenWords.BindData()
+        DataGridForbiddenWords.SelectFirstRow()
+        ' The width is read after binding so it reflects the loaded columns.
+        Me.Width = DataGridForbiddenWords.GetIdealWidth()
+        ' The field keeps the synthesizer referenced after the constructor. The empty string
+        ' speaks nothing audible.
+        foo = New System.Speech.Synthesis.SpeechSynthesizer
+        foo.SpeakAsync("")
+    End Sub
+End Class

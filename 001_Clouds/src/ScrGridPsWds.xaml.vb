@@ -1,0 +1,31 @@
+Imports System
+Imports Crm
+Imports UserControls
+Partial Public Class ScrPsWdsGrid
+    Inherits System.Windows.Window
+    Dim foo As System.Speech.Synthesis.SpeechSynthesizer
+    Private Sub Window1_Loaded(ByVal sender As Object, ByVal e As System.Windows.RoutedEventArgs) Handles Window1.Loaded
+
+    End Sub
+    Public Sub New()
+
+        ' Dit aanroep is vereist voor de Windows-vormontwerper.
+        Me.InitializeComponent()
+
+        ' Voeg eventuele initialisaties na de InitializeComponent()-aanroep toe.
+        Dim ClsSrv As New ClsPsWds
+        DataGridPsWds.PsWds = ClsSrv
+        DataGridPsWds.BindData()
+        DataGridPsWds.SelectFirstRow()
+        ' This shows only rows of the current UserID.
+        DataGridPsWds.BindDataFilter("UserID = '" & Trim(user.UserID.ToString) & "'")
+        ' New rows get the same UserID string the filter uses, so they stay inside the filtered
+        ' view.
+        DataGridPsWds.DefaulValues("UserID") = user.UserID.ToString
+        Me.Width = DataGridPsWds.GetIdealWidth()
+        ' The field keeps the synthesizer referenced after the constructor. The empty string
+        ' speaks nothing audible.
+        foo = New System.Speech.Synthesis.SpeechSynthesizer
+        foo.SpeakAsync("")
+    End Sub
+End Class

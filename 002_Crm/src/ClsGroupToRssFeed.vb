@@ -1,0 +1,456 @@
+#Region " Imports "
+
+Option Strict Off
+Imports System
+Imports System.Data
+Imports System.Data.OleDb
+Imports System.ComponentModel
+Imports CommonLib
+
+#End Region
+
+''' <summary>
+''' Holds one link row between a user group and a news feed, plus a cached list of rows. Every
+''' database call first replaces SqlConnection through OpenConnection.
+''' </summary>
+Public Class ClsGroupToRssFeed
+#Region " Private Class Members "
+
+    Public XmlFileName As String
+    Public SqlConnection As OleDbConnection = New OleDbConnection
+    Public ErrorMessage As String
+    Public TheConnectionString As String
+    Private GlDataView As DataView
+    Private _RssFeedToGroupID As System.Guid
+    Private _UserGroupID As System.Guid
+    Private _RssFeedID As System.Guid
+#End Region
+
+#Region " Other class members "
+
+    ' check if the table is empty
+    Public Function HasItems() As Boolean
+        Try
+            ' Top 1 keeps the check cheap. A single row is enough to tell the table is not empty.
+            Dim DvwTemp As DataView = ClsGlobal.Query("Select Top 1 RssFeedToGroupID from GroupToRssFeed")
+            If DvwTemp.Count > 0 Then
+                Return True
+            Else
+                ' A False result can mean an empty table or a failed query, because the Catch
+                ' below also returns False.
+                Return False
+            End If
+        Catch
+            ' return false because an error occured
+            Return False
+        End Try
+    End Function
+    Private _SqlSpecial As String = ""
+    ''' <summary>
+    ''' When not empty, this text replaces the whole default Select. Criteria is still appended
+    ''' after it with " Where ", so it must not end in its own Where clause.
+    ''' </summary>
+    Public Property SqlSpecial() As String
+        Get
+            Return _SqlSpecial
+        End Get
+        Set(ByVal Value As String)
+            _SqlSpecial = Value
+        End Set
+    End Property
+    ''' <summary>
+    ''' Criteria is appended as SQL text, so it must be a complete condition. The result also
+    ''' replaces the cached list, so a filtered call changes what DvwGroupToRssFeed and FetchFirst
+    ''' see.
+    ''' </summary>
+    Public Function GetListGroupToRssFeed(Optional ByVal Criteria As String = "") As DataView
+        OpenConnection()
+        ' create the command
+        Dim sdlcommand As OleDbCommand = New OleDbCommand()
+        Dim DvwTemp As DataView = Nothing
+
+        ' specify connection, type of command, and Sql statement
+        sdlcommand.Connection = Me.SqlConnection
+        sdlcommand.CommandType = CommandType.Text
+        Dim strsql As String
+        If SqlSpecial = "" Then
+            strsql = "Select  GroupToRssFeed.* "
+            strsql += "From GroupToRssFeed "
+        Else
+            strsql = SqlSpecial
+        End If
+        If Criteria <> "" Then
+            strsql += " Where " & Criteria
+        End If
+        sdlcommand.CommandText = strsql
+
+        ' create the adapter which will run the query
+        Dim sdlAdapter As OleDbDataAdapter = New OleDbDataAdapter(sdlcommand)
+
+        ' create the DataSet
+        Dim sdlDataSet As DataSet = New DataSet()
+
+        ' run the query
+        sdlAdapter.Fill(sdlDataSet)
+
+        ' extract the table from the DataSet
+        If sdlDataSet.Tables.Count > 0 Then
+            ' Stays Nothing when the query yields no table. Errors from Fill are not caught here
+            ' and reach the caller.
+            DvwTemp = sdlDataSet.Tables(0).DefaultView
+        End If
+        GlDataView = DvwTemp
+
+        Return DvwTemp
+    End Function
+    Private Sub OpenConnection()
+        ' Each call swaps in the connection from ClsGlobal. The object created at declaration is
+        ' replaced on first use.
+        SqlConnection = ClsGlobal.GetConnection()
+    End Sub
+    Public Function Update() As Boolean
+        If Not CheckData() Then Return False
+        ' Handle any OleDb errors
+        Try
+            Dim oCrypto As New CryptoCore
+            OpenConnection()
+
+            ' Prepare the OleDb command to update the database
+            Dim strsql As String
+            strsql = "Update GroupToRssFeed Set"
+            strsql += "[UserGroupID] = @UserGroupID,"
+            strsql += "[RssFeedID] = @RssFeedID"
+            strsql += " Where [RssFeedToGroupID] = @RssFeedToGroupID"
+            Dim Sqlcommand As OleDbCommand = New OleDbCommand(strsql, SqlConnection)
+            ' OLE DB binds parameters by position, not by name. They are added in the order they
+            ' appear in the SQL text: UserGroupID, RssFeedID, then the key.
+            Sqlcommand.Parameters.Add(New OleDbParameter("UserGroupID", OleDbType.Guid, 8, "UserGroupID"))
+            Sqlcommand.Parameters("UserGroupID").Value = UserGroupID
+            Sqlcommand.Parameters.Add(New OleDbParameter("RssFeedID", OleDbType.Guid, 8, "RssFeedID"))
+            Sqlcommand.Parameters("RssFeedID").Value = RssFeedID
+            Sqlcommand.Parameters.Add(New OleDbParameter("RssFeedToGroupID", OleDbType.Guid, 8, "RssFeedToGroupID"))
+            Sqlcommand.Parameters("RssFeedToGroupID").Value = RssFeedToGroupID
+            Sqlcommand.ExecuteNonQuery()
+            ' True also when no row has the given key, because the affected row count is not
+            ' checked. Only OleDbException is turned into False.
+            Return True
+        Catch e As System.Data.OleDb.OleDbException
+            ' Determine which Sql error occured, and return an error message
+            ErrorMessage = e.Message
+            Return False
+        End Try
+
+    End Function
+
+    Public Function AddNew() As Boolean
+        If Not CheckData() Then Return False
+
+        Dim oCrypto As New CryptoCore
+
+        ' Create the Sql connection object, and open the connection
+        OpenConnection()
+
+        ' Prepare the OleDb command to update the database
+        Dim strsql As String
+        strsql = "Insert Into GroupToRssFeed (  [RssFeedToGroupID],  [UserGroupID],  [RssFeedID])"
+        strsql += "Values ( @RssFeedToGroupID ,  @UserGroupID ,  @RssFeedID )"
+        Dim Sqlcommand As OleDbCommand = New OleDbCommand(strsql, SqlConnection)
+        ' Parameters follow the column list order: key, UserGroupID, RssFeedID.
+        Sqlcommand.Parameters.Add(New OleDbParameter("RssFeedToGroupID", OleDbType.Guid, 8, "RssFeedToGroupID"))
+        ' When NoNewGuid is True, the caller's RssFeedToGroupID is inserted as the key and must
+        ' not already exist in the table.
+        If Me.NoNewGuid Then
+            Sqlcommand.Parameters("RssFeedToGroupID").Value = RssFeedToGroupID
+        Else
+            Dim guidtest As System.Guid
+            guidtest = System.Guid.NewGuid
+            Sqlcommand.Parameters("RssFeedToGroupID").Value = guidtest
+            ' The new key is written back before the insert runs. The object can then Update or
+            ' Delete the same row, but it keeps this key even if the insert fails.
+            Me.RssFeedToGroupID = guidtest
+        End If
+
+        Sqlcommand.Parameters.Add(New OleDbParameter("UserGroupID", OleDbType.Guid, 8, "UserGroupID"))
+        Sqlcommand.Parameters("UserGroupID").Value = UserGroupID
+
+        Sqlcommand.Parameters.Add(New OleDbParameter("RssFeedID", OleDbType.Guid, 8, "RssFeedID"))
+        Sqlcommand.Parameters("RssFeedID").Value = RssFeedID
+
+
+        Try
+            ' Execute the command
+            Sqlcommand.ExecuteNonQuery()
+
+
+            Return True
+        Catch e As System.Data.OleDb.OleDbException
+
+            ' Determine which Sql error occured, and return an error message
+            Dim ErrMsg As String
+            ErrMsg = e.Message
+
+            ErrorMessage = e.Message
+            Return False
+        End Try
+    End Function
+    Public Function Fetch(ByVal RssFeedToGroupID As System.Guid) As Boolean
+        Try
+            ' Clear runs first so that columns holding DBNull leave their property at Guid.Empty
+            ' instead of a value from an earlier record.
+            Clear()
+            ' Create the Sql connection object, and open the connection
+            OpenConnection()
+
+            ' Create the command object, and specify the Sql statement to be executed
+            Dim sdlcommand As OleDbCommand = New OleDbCommand()
+            sdlcommand.Connection = SqlConnection
+            sdlcommand.CommandType = CommandType.Text
+            ' The requested key is kept even when no row matches, so a following Delete or Update
+            ' targets this key.
+            Me._RssFeedToGroupID = RssFeedToGroupID
+            Dim strsql As String
+            strsql = "Select * From GroupToRssFeed where 	RssFeedToGroupID = @RssFeedToGroupID"
+            sdlcommand = New OleDbCommand(strsql, SqlConnection)
+            sdlcommand.Parameters.Add(New OleDbParameter("RssFeedToGroupID", OleDbType.Guid, 8, "RssFeedToGroupID"))
+            sdlcommand.Parameters("RssFeedToGroupID").Value = RssFeedToGroupID
+
+            ' Create the adapter which will run the query
+            Dim sdlAdapter As OleDbDataAdapter = New OleDbDataAdapter(sdlcommand)
+
+            ' Create the DataSet
+            Dim sdlDataSet As DataSet = New DataSet()
+
+            ' Run the query to retrieve the information for the specified record
+            sdlAdapter.Fill(sdlDataSet)
+
+            ' Retrieve the record from the DataSet
+            If sdlDataSet.Tables.Count > 0 Then
+                Dim DvwTemp As DataView = sdlDataSet.Tables(0).DefaultView
+
+                ' Zero rows, or more than one, gives False and loads no fields.
+                If DvwTemp.Count = 1 Then
+                    If Not IsDBNull(DvwTemp.Item(0)("RssFeedToGroupID")) Then
+                        Dim converter As GuidConverter = New GuidConverter
+                        ' The value is converted to text and parsed back into a Guid, so any type
+                        ' the converter can print as a Guid is accepted.
+                        Me.RssFeedToGroupID = New System.Guid(converter.ConvertToString(DvwTemp.Item(0)("RssFeedToGroupID")))
+                    End If
+
+
+                    If Not IsDBNull(DvwTemp.Item(0)("UserGroupID")) Then
+                        Dim converter As GuidConverter = New GuidConverter
+                        Me.UserGroupID = New System.Guid(converter.ConvertToString(DvwTemp.Item(0)("UserGroupID")))
+                    End If
+                    If Not IsDBNull(DvwTemp.Item(0)("RssFeedID")) Then
+                        Dim converter As GuidConverter = New GuidConverter
+                        Me.RssFeedID = New System.Guid(converter.ConvertToString(DvwTemp.Item(0)("RssFeedID")))
+                    End If
+
+                    Dim crypto As New CryptoCore
+                    Return True
+                Else
+                    Return False
+                End If
+            End If
+        Catch e As System.Data.OleDb.OleDbException
+            ' Determine which Sql error occured, and return an error message
+            ErrorMessage = e.Message
+            Return False
+        End Try
+
+    End Function
+
+
+    ''' <summary>
+    ''' Always returns True. AddNew and Update stop and return False whenever this returns False.
+    ''' </summary>
+    Public Function CheckData() As Boolean
+        Dim allReady As Boolean
+        allReady = True
+
+        Return allReady
+    End Function
+
+    Public Property RssFeedToGroupID() As System.Guid
+        Get
+            Return _RssFeedToGroupID
+        End Get
+        Set(ByVal Value As System.Guid)
+            _RssFeedToGroupID = Value
+        End Set
+    End Property
+
+
+    Public Property UserGroupID() As System.Guid
+        Get
+            Return _UserGroupID
+        End Get
+        Set(ByVal Value As System.Guid)
+            _UserGroupID = Value
+        End Set
+    End Property
+
+
+    Public Property RssFeedID() As System.Guid
+        Get
+            Return _RssFeedID
+        End Get
+        Set(ByVal Value As System.Guid)
+            _RssFeedID = Value
+        End Set
+    End Property
+
+
+    Public Function BeforeUpdate() As Boolean
+        Dim successful As Boolean
+
+        successful = True
+
+        Return successful
+    End Function
+
+    Public Function DeleteAll() As Boolean
+        Try
+            OpenConnection()
+            ' Prepare the OleDb command to update the database
+            Dim strsql As String
+            ' Removes every row of the table, not only rows for this group or feed.
+            strsql = "Delete * From GroupToRssFeed "
+
+            Dim Sqlcommand As OleDbCommand = New OleDbCommand(strsql, SqlConnection)
+
+            Sqlcommand.ExecuteNonQuery()
+
+            Return True
+        Catch e As System.Data.OleDb.OleDbException
+            ' Determine which Sql error occured, and return an error message
+            ErrorMessage = e.Message
+            Return False
+        End Try
+
+    End Function
+
+    Public Function Delete() As Boolean
+        Try
+            OpenConnection()
+            ' Prepare the OleDb command to update the database
+            Dim strsql As String
+            strsql = "Delete From GroupToRssFeed Where "
+            strsql += " RssFeedToGroupID = @RssFeedToGroupID"
+
+            Dim Sqlcommand As OleDbCommand = New OleDbCommand(strsql, SqlConnection)
+            Sqlcommand.Parameters.Add(New OleDbParameter("RssFeedToGroupID", OleDbType.Guid, 8, "RssFeedToGroupID"))
+            Sqlcommand.Parameters("RssFeedToGroupID").Value = RssFeedToGroupID
+
+            Sqlcommand.ExecuteNonQuery()
+            ' True even when no row had the current key.
+            Return True
+        Catch e As System.Data.OleDb.OleDbException
+            ' Determine which Sql error occured, and return an error message
+            ErrorMessage = e.Message
+            Return False
+        End Try
+    End Function
+
+    Private Function GetNewId() As Long
+        Try
+            OpenConnection()
+            Dim sdlcommand As New OleDbCommand()
+            sdlcommand.Connection = SqlConnection
+            sdlcommand.CommandType = CommandType.Text
+            Dim DvwTemp As DataView
+            Dim strsql As String
+            strsql = "Select Max(RssFeedToGroupID) as MaxID From GroupToRssFeed"
+            sdlcommand = New OleDbCommand(strsql, SqlConnection)
+            ' Create the adapter which will run the query
+            Dim sdlAdapter As New OleDbDataAdapter(sdlcommand)
+            ' Create the DataSet
+            Dim sdlDataSet As New DataSet
+            ' Run the query to retrieve the highest id
+            sdlAdapter.Fill(sdlDataSet)
+            ' Retrieve the value from the DataSet
+            If sdlDataSet.Tables.Count > 0 Then
+                DvwTemp = sdlDataSet.Tables(0).DefaultView
+                If DvwTemp.Count = 1 Then
+                    Return Convert.ToInt32(DvwTemp.Item(0)("MaxID"))
+                Else
+                    Return 0
+                End If
+            End If
+        Catch
+        End Try
+    End Function
+    Public Function FetchFirst() As Boolean
+        ' Uses the cached list, which may be filtered by the last Criteria. When the list is
+        ' empty, a new row is inserted from the current field values.
+        If (DvwGroupToRssFeed.Count = 0) Then
+            GetDefaulValues()
+            AddNew()
+        Else
+            ' The key is read as text and parsed, so the column must print as a valid Guid.
+            Fetch(New System.Guid(CStr(DvwGroupToRssFeed.Item(0)("RssFeedToGroupID"))))
+        End If
+
+    End Function
+
+    Public Sub GetDefaulValues()
+    End Sub
+
+    ''' <summary>
+    ''' Resets all three keys to Guid.Empty, then applies defaults. Fetch relies on this for missing
+    ''' columns.
+    ''' </summary>
+    Public Sub Clear()
+
+        RssFeedToGroupID = System.Guid.Empty
+        UserGroupID = System.Guid.Empty
+        RssFeedID = System.Guid.Empty
+
+        'set the default values of the member variables for this record
+        GetDefaulValues()
+    End Sub
+
+    Public Sub SaveAll()
+    End Sub
+
+#End Region
+
+    Public Sub ResetList()
+        ' Reloads the cache without criteria. Use it after adds or deletes so FetchFirst sees
+        ' current rows.
+        GlDataView = GetListGroupToRssFeed()
+    End Sub
+    Public Property DvwGroupToRssFeed() As DataView
+        Get
+            ' if the dataview has not been previously set, then set it
+            If (GlDataView Is Nothing) Then
+                ' Loaded on first read only. Later table changes are not seen until ResetList or
+                ' GetListGroupToRssFeed runs.
+                GlDataView = GetListGroupToRssFeed()
+
+            End If
+
+            Return GlDataView
+
+        End Get
+
+        Set(ByVal Value As DataView)
+            MsgBox("Unexpected")
+        End Set
+    End Property
+
+    Private _noNewguid As Boolean
+    ''' <summary>
+    ''' When True, AddNew inserts the current RssFeedToGroupID instead of generating a new one.
+    ''' </summary>
+    Public Property NoNewGuid() As Boolean
+        Get
+            Return _noNewguid
+        End Get
+        Set(ByVal Value As Boolean)
+            _noNewguid = Value
+
+        End Set
+    End Property
+
+End Class

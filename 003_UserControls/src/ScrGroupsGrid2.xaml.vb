@@ -1,0 +1,28 @@
+Imports System.Windows
+Imports System.Windows.Controls
+
+Partial Public Class ScrGroupsGrid2
+    Inherits System.Windows.Window
+
+    Private Sub Window1_Loaded(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles Window1.Loaded
+    End Sub
+
+    Dim foo As System.Speech.Synthesis.SpeechSynthesizer
+    Public Sub New()
+
+        ' Llamada necesaria para el diseñador.
+        InitializeComponent()
+        ' Groups is assigned before BindData and SelectFirstRow, which work on it. The width is
+        ' read only after binding.
+        Dim Groups As New Crm.ClsGroups
+        DataGridGroups.Groups = Groups
+        DataGridGroups.BindData()
+        DataGridGroups.SelectFirstRow()
+        Me.Width = DataGridGroups.GetIdealWidth
+        ' Agregue cualquier inicialización después de la llamada a InitializeComponent() .
+        foo = New System.Speech.Synthesis.SpeechSynthesizer
+
+        foo.SpeakAsync("")
+    End Sub
+
+End Class
