@@ -23,7 +23,7 @@ Public Class ClsUrl
     Private _UrlLong As String
     Public Property UrlLong() As String
         Get
-            If Not StartUrl.ToLower.StartsWith("http://") Then
+            If Not StartUrl.ToLower.StartsWith("http://") And Not StartUrl.ToLower.StartsWith("https://") Then
                 _UrlLong = "http://" & StartUrl
             Else
                 _UrlLong = StartUrl
@@ -114,7 +114,7 @@ Public Class ClsUrl
         Get
             If Len(UrlLong) > 8 Then
                 Dim sp As Integer
-                sp = InStr(8, UrlLong, "/")
+                sp = InStr(9, UrlLong, "/")
                 If sp <> 0 Then
                     _DomainName = Left(UrlLong, sp - 1)
                 Else
@@ -235,7 +235,7 @@ Public Class ClsUrl
         Try
             ' The cache file name comes from DomainNameClean, so all pages on one host share one
             ' icon. An existing cached file skips the download.
-            fileNameSave = plusbar(MapIcons) + DomainNameClean + ".jpg"
+            fileNameSave = CommonFunctions.plusbar(MapIcons) + DomainNameClean + ".jpg"
 
             If IO.File.Exists(fileNameSave) Then
                 Dim Image1 As New System.Windows.Media.Imaging.BitmapImage(New Uri(fileNameSave))

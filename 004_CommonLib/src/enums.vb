@@ -42,3 +42,29 @@ Public Enum ETypeField
     DateField = 5
 
 End Enum
+
+''' <summary>
+''' Special folders for CommonFunctions.GetSpecialMap. The values are the MapSpecialID of the MapSpecial rows.
+''' </summary>
+Public Enum SpecialMap
+    MyDocument = 1
+    ApplicationData = 2
+    CommonApplicationData = 3
+    CommonProgramFiles = 4
+    Cookies = 5
+    Desktop = 6
+    DesktopDirectory = 7
+    Favorites = 8
+    History = 9
+    InternetCache = 10
+    LocalApplicationData = 11
+    MyComputer = 12
+    MyMusic = 13
+    MyPictures = 14
+    ProgramFiles = 15
+    Programs = 16
+    Recent = 17
+    StartMenu = 18
+    Startup = 19
+    System = 20
+End Enum

@@ -85,7 +85,7 @@ Public Class SearchAlfabet
                     tmImg.Height = 15
                     tmImg.Width = 15
                     tmImg.Stretch = Stretch.Fill
-                    tmImg.Visibility = Windows.Visibility.Visible
+                    tmImg.Visibility = System.Windows.Visibility.Visible
                     newbutton.Content = tmImg
                     AddHandler newbutton.Click, AddressOf Cls
                 Case 2
@@ -96,7 +96,7 @@ Public Class SearchAlfabet
                     tmImg.Height = 15
                     tmImg.Width = 15
                     tmImg.Stretch = Stretch.Fill
-                    tmImg.Visibility = Windows.Visibility.Visible
+                    tmImg.Visibility = System.Windows.Visibility.Visible
                     newbutton.Content = tmImg
                     AddHandler newbutton.Click, AddressOf BackSpace
                 Case 3
@@ -107,7 +107,7 @@ Public Class SearchAlfabet
                     tmImg.Height = 15
                     tmImg.Width = 15
                     tmImg.Stretch = Stretch.Fill
-                    tmImg.Visibility = Windows.Visibility.Visible
+                    tmImg.Visibility = System.Windows.Visibility.Visible
                     newbutton.Content = tmImg
                     AddHandler newbutton.Click, AddressOf Alfabetic
             End Select
@@ -159,14 +159,14 @@ Public Class SearchAlfabet
         RaiseEvent searchChanged(txtsearch.Text)
     End Sub
 
-    Private Sub txtsearch_KeyDown(sender As Object, e As Windows.Input.KeyEventArgs) Handles txtsearch.KeyDown
+    Private Sub txtsearch_KeyDown(sender As Object, e As System.Windows.Input.KeyEventArgs) Handles txtsearch.KeyDown
         ' Enter raises EnterClick without passing the text. Handlers read it themselves.
         If e.Key = Key.Enter Then
             RaiseEvent EnterClick()
         End If
     End Sub
 
-    Private Sub txtsearch_KeyUp(sender As Object, e As Windows.Input.KeyEventArgs) Handles txtsearch.KeyUp
+    Private Sub txtsearch_KeyUp(sender As Object, e As System.Windows.Input.KeyEventArgs) Handles txtsearch.KeyUp
 
     End Sub
 

@@ -77,6 +77,7 @@ Public Enum IboxStyle
     OkCancel = 1
     YesNo = 2
     OK = 3
+    Alert = 4
 
 End Enum
 ''' <summary>

@@ -129,7 +129,7 @@ Public Class CtrlFileDialog
                 If arr_Names.Count = 0 Then
                     _Filter = "All Files (*.*)|*.*"
                 Else
-                    _Filter = CommonFunctions.ConvertToFilter(arr_Names, Echte_Arraylist)
+                    _Filter = CommonFunctions.ConvertToFilter(Echte_Arraylist, arr_Names)
                 End If
             End If
         End Set

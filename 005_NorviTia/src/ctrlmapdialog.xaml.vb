@@ -23,7 +23,7 @@ Public Class CtrlMapDialog
 
             End Try
             fbd.SelectedPath = System.Environment.GetFolderPath(System.Environment.SpecialFolder.MyPictures)
-            If fbd.ShowDialog = Windows.Forms.DialogResult.OK Then
+            If fbd.ShowDialog = System.Windows.Forms.DialogResult.OK Then
                 ' Cancel or an empty selection leaves the text unchanged.
                 If fbd.SelectedPath <> String.Empty Then
                     TextBox1.Text = fbd.SelectedPath

@@ -45,10 +45,10 @@ Public Class DropDownData
         End Get
         Set(value As Boolean)
             If value Then
-                BtnSelect.Visibility = Windows.Visibility.Visible
+                BtnSelect.Visibility = System.Windows.Visibility.Visible
             Else
                 ' Hidden keeps the button's space in the DockPanel, unlike Collapsed.
-                BtnSelect.Visibility = Windows.Visibility.Hidden
+                BtnSelect.Visibility = System.Windows.Visibility.Hidden
             End If
             _ButtonVisible = value
         End Set

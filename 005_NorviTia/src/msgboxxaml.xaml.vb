@@ -12,18 +12,18 @@ Partial Public Class msgboxxaml
         ' The OK tag covers OK and Yes, and CANCEL covers Cancel and No, so the caller reads
         ' the same two values whatever the style.
         Select Case BoxStype
-            Case IboxStyle.OK
-                BtnCancel.Visibility = Windows.Visibility.Hidden
+            Case IboxStyle.OK, IboxStyle.Alert
+                BtnCancel.Visibility = System.Windows.Visibility.Hidden
                 BtnOk.ButtonType = ButtonStyle.Ok
                 ' A Hidden button still takes up layout space. Width 0 lets OK move to the
                 ' right edge.
                 BtnCancel.Width = 0
             Case IboxStyle.OkCancel
-                BtnCancel.Visibility = Windows.Visibility.Visible
+                BtnCancel.Visibility = System.Windows.Visibility.Visible
                 BtnOk.ButtonType = ButtonStyle.Ok
                 BtnCancel.ButtonType = ButtonStyle.Cancel
             Case IboxStyle.YesNo
-                BtnCancel.Visibility = Windows.Visibility.Visible
+                BtnCancel.Visibility = System.Windows.Visibility.Visible
                 BtnOk.ButtonType = ButtonStyle.Yes
                 BtnCancel.ButtonType = ButtonStyle.no
 
@@ -61,9 +61,9 @@ Partial Public Class msgboxxaml
 
     Private Sub msgboxxaml_KeyDown(ByVal sender As System.Object, ByVal e As System.Windows.Input.KeyEventArgs) Handles Me.KeyDown
 
-        If e.Key = Windows.Input.Key.Escape Then Me.HideWindowCancel()
+        If e.Key = System.Windows.Input.Key.Escape Then Me.HideWindowCancel()
         ' Enter always gives OK and Escape always gives CANCEL, including in a Yes/No box.
-        If e.Key = Windows.Input.Key.Return Then Me.HideWindowOK()
+        If e.Key = System.Windows.Input.Key.Return Then Me.HideWindowOK()
 
     End Sub
 

@@ -24,7 +24,7 @@ Public Class options
             img.Height = 20
             img.Width = 20
             img.Margin = New Thickness(5)
-            img.HorizontalAlignment = Windows.HorizontalAlignment.Left
+            img.HorizontalAlignment = System.Windows.HorizontalAlignment.Left
             img.Stretch = Stretch.Fill
 
             ' The icon path is relative: IconFile "a" loads "./Resources/a.png".
@@ -37,7 +37,7 @@ Public Class options
             If i = 0 Then
                 rad.IsChecked = True
             End If
-            rad.VerticalAlignment = Windows.VerticalAlignment.Top
+            rad.VerticalAlignment = System.Windows.VerticalAlignment.Top
             rad.Height = 18
             rad.Content = lstOptions(i).Item
             rad.Margin = New Thickness(5)
