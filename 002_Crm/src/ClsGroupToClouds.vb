@@ -1,4 +1,4 @@
-Imports Crm.CommonLib
+Imports CommonLib
 Imports System.Data
 Imports System.Data.OleDb
 

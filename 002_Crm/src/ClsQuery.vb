@@ -56,7 +56,6 @@ Public Class ClsQuery
     Public Function GetListQuery(Optional ByVal Criteria As String = "") As DataView
         OpenConnection()
         Dim SqlCommand As New OleDbCommand
-        Dim GetListQuery As DataView = Nothing
         Dim sql As String
         Dim Ds As DataSet
         Dim Da As OleDbDataAdapter

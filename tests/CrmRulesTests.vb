@@ -1,0 +1,119 @@
+Imports System.Data.OleDb
+Imports Crm
+
+''' <summary>
+''' The rules the data jobs rest on: the rights of a non-administrator, the cloud website XML, and
+''' the Access SQL forms the program writes, as the OleDb replacement runs them.
+''' </summary>
+Public Class CrmRulesTests
+    Inherits DatabaseTest
+
+    Private Function AddMap(ByVal Name As String, ByVal Owner As Guid, ByVal PrivateItem As Boolean) As ClsMap
+        Dim m As New ClsMap With {.Name = Name, .UserID = Owner, .PrivateItem = PrivateItem}
+        Assert.True(m.AddNew(), m.ErrorMessage)
+        Return m
+    End Function
+
+    Private Shared Function Names(ByVal View As DataView) As String
+        Return String.Join(",", View.Cast(Of DataRowView).Select(Function(r) CStr(r("Name"))).OrderBy(Function(n) n))
+    End Function
+
+    <Fact>
+    Public Sub NonAdministratorSeesHisOwnAndHisGroupsItemsOrAllButThose()
+        Dim me_ = Guid.NewGuid, other = Guid.NewGuid, group = Guid.NewGuid
+        AddMap("OthersPrivate", other, True)
+        Dim granted = AddMap("Granted", other, False)
+        AddMap("NotGranted", other, False)
+        AddMap("Mine", me_, True)
+        Dim right As New ClsGroupToMap With {.UserGroupID = group, .MapID = granted.MapID}
+        Assert.True(right.AddNew(), right.ErrorMessage)
+
+        LogOn(me_, group, False)
+        Assert.Equal("Granted,Mine", Names(New ClsMap().GetListMap("")))
+        Assert.Equal("Mine", Names(New ClsMap().GetListMap("Map.Name Like '%i%'")))
+
+        LogOn(me_, group, False, EveryThingExceptThis:=True)
+        Assert.Equal("Mine,NotGranted", Names(New ClsMap().GetListMap("")))
+
+        LogOn(AdminUserID, AdminGroupID, True)
+        Assert.Equal("Granted,Mine,NotGranted,OthersPrivate", Names(New ClsMap().GetListMap("")))
+    End Sub
+
+    Private Const CloudXml As String = "<RootWebCloud><Title>Family</Title><DescriptionRoot>Our links</DescriptionRoot><WbGuid>AB12</WbGuid><StartPage>http://start.example</StartPage><View>Tree</View><items>" &
+        "<WebCloud><ImageUrl></ImageUrl><Name>Mail Ann</Name><Description>Work</Description><GroupName>Ann</GroupName><Url>MAILTO:ann@example.com</Url></WebCloud>" &
+        "<WebCloud><ImageUrl></ImageUrl><Name>Site Ann</Name><Description>Home</Description><GroupName>ANN</GroupName><Url>http://ann.example</Url></WebCloud>" &
+        "<WebCloud><ImageUrl></ImageUrl><Name>Bob</Name><Description>Friend</Description><GroupName>Bob</GroupName><Url>http://bob.example</Url></WebCloud>" &
+        "</items></RootWebCloud>"
+
+    <Fact>
+    Public Sub CloudWebsiteXmlIsReadIntoItsViews()
+        Dim wc As New ClsWebCloud(CloudXml, SourceXML.XMLString)
+        Assert.False(wc.HasError, wc.ErrorMessage)
+        Assert.Equal("Family", wc.Title)
+        Assert.Equal("http://start.example", wc.StartPage)
+        Assert.Equal(1, wc.ViewTextToNumber(wc.View))
+        Assert.Equal(3, wc.GetListWebCloud("").Count)
+        Assert.Equal(2, wc.GetGroupName().Count)
+        Dim bob = wc.GetListWebCloud("Name = 'Bob'")
+        Assert.True(wc.Fetch(CType(bob(0)("WebcloudID"), Guid)))
+        Assert.Equal("http://bob.example", wc.Url)
+        Assert.False(wc.Fetch(Guid.NewGuid))
+
+        Dim bad As New ClsWebCloud("<RootWebCloud><Title>", SourceXML.XMLString)
+        Assert.True(bad.HasError)
+    End Sub
+
+    <Fact>
+    Public Sub CloudWebsiteAddedToContactsGoesIntoTheDefaultCategory()
+        Dim g As New ClsGroups With {.GroupName = "Friends", .DefaultValue = True}
+        Assert.True(g.AddNew(), g.ErrorMessage)
+        Dim wc As New ClsWebCloud(CloudXml, SourceXML.XMLString)
+        wc.UrlCloudWebSite = "http://cloud.example/acw_1.xml"
+        ' The question whether to import the details too is a WPF message box, whose assembly is not
+        ' here: the contact itself is stored before it is asked.
+        Assert.Throws(Of IO.FileNotFoundException)(Sub() wc.AddToContacts())
+        Dim c As New ClsContacts
+        Dim list = c.GetListContacts("Contacts.Name = 'Family'")
+        Assert.Equal(1, list.Count)
+        Assert.True(c.Fetch(CType(list(0)("ContactID"), Guid)))
+        Assert.Equal(g.GroupID, c.GroupId)
+        Assert.Equal(1, c.ViewWebCloud)
+        Assert.Equal("http://cloud.example/acw_1.xml", c.CloudWebSite)
+    End Sub
+
+    <Fact>
+    Public Sub AccessSqlFormsRunOnTheReplacement()
+        Assert.Equal(2, ClsGlobal.Query("Select Top 2 * From MapSpecial Where Sequence > 10 Order By Sequence").Count)
+        Assert.Equal(11, ClsGlobal.Query("Select Top 2 * From MapSpecial Where Sequence > 10 Order By Sequence")(0)("MapSpecialID"))
+
+        ClsGlobal.QueryNoView("Delete * From TypeLink Where TypeLinkId = 6")
+        Assert.Equal(5, ClsGlobal.Query("Select * From TypeLink").Count)
+
+        Dim upper = "{guid {" & AdminGroupID.ToString.ToUpper & "}}"
+        Assert.Equal(1, ClsGlobal.Query("SELECT * FROM UserGroups WHERE (((UserGroups.UserGroupID)=" & upper & "))").Count)
+        Assert.Equal(1, ClsGlobal.Query("Select * From Users Where UserGroupID = '" & AdminGroupID.ToString & "'").Count)
+        Dim admin = ClsGlobal.Query("Select * From UserGroups Where Administrator = True And EveryThingExceptThis = False")
+        Assert.Equal(1, admin.Count)
+        Assert.Equal(AdminGroupID, admin(0)("UserGroupID"))
+        Assert.Equal(True, admin(0)("Administrator"))
+        Assert.Equal(1, ClsGlobal.Query("Select * From UserGroups Where Administrator = -1").Count)
+
+        Dim view = ClsGlobal.Query("Select 'x' As Kind, GroupName as Name From Groups Union Select 'y' As Kind, GroupName From UserGroups")
+        Assert.Equal("Administrators", view(0)("Name"))
+
+        ClsGlobal.QueryNoView(" ALTER TABLE PageSpecial  ADD COLUMN Extra TEXT(10) ")
+        ClsGlobal.QueryNoView("Update PageSpecial Set[Extra] = 'ABC' Where Code = 'ie'")
+        Assert.Equal(1, ClsGlobal.Query("Select * From PageSpecial Where Extra = 'abc'").Count)
+        Assert.Throws(Of OleDbException)(Sub() ClsGlobal.QueryNoView(" ALTER TABLE Search  ADD COLUMN Checked Bit "))
+        Assert.Throws(Of OleDbException)(Sub() ClsGlobal.Query("Select * From NoSuchTable"))
+    End Sub
+
+    <Fact>
+    Public Sub AMissingDatabaseFileIsAnOleDbError()
+        ClsGlobal.CloseConnection()
+        ClsGlobal.MSAccesFile = DatabaseFile & ".missing"
+        Assert.Throws(Of OleDbException)(Function() ClsGlobal.GetConnection())
+        Assert.False(New ClsGroups().HasItems())
+        Assert.False(System.IO.File.Exists(DatabaseFile & ".missing"))
+    End Sub
+End Class

@@ -1,0 +1,306 @@
+Imports Crm
+
+''' <summary>
+''' The data classes on a fresh copy of the template database: add, change, list with criteria and
+''' delete, as the screens call them.
+''' </summary>
+Public Class CrmTests
+    Inherits DatabaseTest
+
+    <Fact>
+    Public Sub CategoriesAddChangeListDelete()
+        Dim g As New ClsGroups
+        g.GroupName = "News"
+        g.Description = "Papers"
+        Assert.True(g.AddNew(), g.ErrorMessage)
+        Dim id = g.GroupID
+
+        Dim other As New ClsGroups
+        Assert.True(other.Fetch(id))
+        Assert.Equal("News", other.GroupName)
+        other.GroupName = "Daily news"
+        other.DefaultValue = True
+        Assert.True(other.Update(), other.ErrorMessage)
+
+        Dim list = g.GetListGroups("GroupName = 'daily NEWS'")
+        Assert.Equal(1, list.Count)
+        Assert.Equal(id, list(0)("GroupID"))
+        Assert.Equal(True, list(0)("DefaultValue"))
+        Assert.Equal(id, g.GetDefaultID())
+
+        Assert.True(other.Delete())
+        Assert.False(g.Fetch(id))
+        Assert.Equal(Guid.Empty, g.GetDefaultID())
+        g.GroupName = New String("x"c, 51)
+        Assert.False(g.AddNew())
+        Assert.Equal("GroupName can have maximum 50 characters", g.ErrorMessage)
+    End Sub
+
+    <Fact>
+    Public Sub UserGroupsAndTheirRightsLinkTables()
+        Dim ug As New ClsUserGroups
+        ug.GroupName = "Kids"
+        ug.UserCanAddPrivateLinks = True
+        Assert.True(ug.AddNew(), ug.ErrorMessage)
+        ug.EveryThingExceptThis = True
+        Assert.True(ug.Update(), ug.ErrorMessage)
+        Dim read As New ClsUserGroups
+        Assert.True(read.Fetch(ug.UserGroupID))
+        Assert.True(read.EveryThingExceptThis)
+        Assert.False(read.Administrator)
+        Assert.Equal(1, ug.GetListUserGroups("Administrator = True").Count)
+
+        Dim item = Guid.NewGuid
+        Dim gid = ug.UserGroupID
+        Dim m As New ClsGroupToMap With {.UserGroupID = gid, .MapID = item}
+        Assert.True(m.AddNew(), m.ErrorMessage)
+        Dim f As New ClsGroupToFavorites With {.UserGroupID = gid, .FavoriteID = item}
+        Assert.True(f.AddNew(), f.ErrorMessage)
+        Dim c As New ClsGroupToClouds With {.UserGroupID = gid, .CloudID = item}
+        Assert.True(c.AddNew(), c.ErrorMessage)
+        Dim fb As New ClsGroupToForbidden With {.UserGroupID = gid, .ForbiddenID = item}
+        Assert.True(fb.AddNew(), fb.ErrorMessage)
+        Dim fw As New ClsGroupToForBiddenWords With {.UserGroupID = gid, .ForbiddenWordID = item}
+        Assert.True(fw.AddNew(), fw.ErrorMessage)
+        Dim ml As New ClsGroupToMultipleLink With {.UserGroupID = gid, .MutipleLinkID = item}
+        Assert.True(ml.AddNew(), ml.ErrorMessage)
+        Dim r As New ClsGroupToRssFeed With {.UserGroupID = gid, .RssFeedID = item}
+        Assert.True(r.AddNew(), r.ErrorMessage)
+        Dim s As New ClsGroupToSearchRobots With {.UserGroupID = gid, .SearchRobotsID = item}
+        Assert.True(s.AddNew(), s.ErrorMessage)
+        Dim w As New ClsGroupToWindowsProgram With {.UserGroupID = gid, .WindowProgramID = item}
+        Assert.True(w.AddNew(), w.ErrorMessage)
+
+        Dim crit = "UserGroupID = {guid {" & gid.ToString & "}}"
+        Assert.Equal(item, m.GetListGroupToMap(crit)(0)("MapID"))
+        Assert.Equal(item, f.GetListGroupToFavorites(crit)(0)("FavoriteID"))
+        Assert.Equal(item, c.GetListGroupToClouds(crit)(0)("CloudID"))
+        Assert.Equal(item, fb.GetListGroupToForbidden(crit)(0)("ForbiddenID"))
+        Assert.Equal(item, fw.GetListGroupToForBiddenWords(crit)(0)("ForbiddenWordID"))
+        Assert.Equal(item, ml.GetListGroupToMultipleLink(crit)(0)("MutipleLinkID"))
+        Assert.Equal(item, r.GetListGroupToRssFeed(crit)(0)("RssFeedID"))
+        Assert.Equal(item, s.GetListGroupToSearchRobots(crit)(0)("SearchRobotsID"))
+        Assert.Equal(item, w.GetListGroupToWindowsProgram(crit)(0)("WindowProgramID"))
+
+        Assert.True(m.Delete() And f.Delete() And c.Delete() And fb.Delete() And fw.Delete() And ml.Delete() And r.Delete() And s.Delete() And w.Delete())
+        For Each table In {"GroupToMap", "GroupToFavorites", "GroupToClouds", "GroupToForbidden", "GroupToForBiddenWords", "GroupToMultipleLink", "GroupToRssFeed", "GroupToSearchRobots", "GroupToWindowsProgram"}
+            Assert.Equal(0, ClsGlobal.Query("Select * From " & table).Count)
+        Next
+        Assert.True(ug.Delete())
+        Assert.False(read.Fetch(gid))
+    End Sub
+
+    <Fact>
+    Public Sub ContactsWithTheirDetails()
+        Dim c As New ClsContacts
+        c.Name = "Ann"
+        c.ViewWebCloud = 1
+        Assert.True(c.AddNew(), c.ErrorMessage)
+        Dim d As New ClsContactDetail
+        d.ContactID = c.ContactID
+        d.Name = "Mail"
+        d.DetailUrl = "ann@example.com"
+        d.DetailType = 1
+        Assert.True(d.AddNew(), d.ErrorMessage)
+        d.Description = "Work"
+        Assert.True(d.Update(), d.ErrorMessage)
+
+        Dim list = c.GetListContacts("Contacts.Name = 'ann'")
+        Assert.Equal(1, list.Count)
+        Assert.Equal("Tree", list(0)("ContactViewTitleView"))
+        Dim details = d.GetListContactDetail("ContactID = '" & c.ContactID.ToString & "'")
+        Assert.Equal(1, details.Count)
+        Assert.Equal("Work", details(0)("Description"))
+
+        c.Name = "Ann Smith"
+        Assert.True(c.Update(), c.ErrorMessage)
+        Dim read As New ClsContacts
+        Assert.True(read.Fetch(c.ContactID))
+        Assert.Equal("Ann Smith", read.Name)
+        Assert.True(d.Delete())
+        Assert.True(c.Delete())
+        Assert.Equal(0, c.GetListContacts("").Count)
+        Assert.Equal(0, d.GetListContactDetail("").Count)
+    End Sub
+
+    <Fact>
+    Public Sub ForbiddenSitesAndWords()
+        Dim f As New ClsForbidden
+        f.Name = "Games"
+        f.Url = "www.games.example"
+        Assert.True(f.AddNew(), f.ErrorMessage)
+        f.Url = "www.games.example/play"
+        Assert.True(f.Update(), f.ErrorMessage)
+        Assert.Equal("www.games.example/play", f.GetListForbidden("Name = 'games'")(0)("Url"))
+        Assert.True(f.Delete())
+        Assert.Equal(0, f.GetListForbidden("").Count)
+
+        Dim w As New ClsForbiddenWords
+        w.Word = "poker"
+        Assert.True(w.AddNew(), w.ErrorMessage)
+        Assert.True(w.ExistsWord("POKER"))
+        w.Word = "dice"
+        Assert.True(w.Update(), w.ErrorMessage)
+        Assert.Equal(1, w.GetListForbiddenWords("Word = 'dice'").Count)
+        Assert.True(w.Delete())
+        Assert.False(w.ExistsWord("dice"))
+    End Sub
+
+    <Fact>
+    Public Sub FoldersWithTheirSpecialFolderAndSequence()
+        Dim special As New ClsMapSpecial
+        Assert.Equal(20, special.GetListMapSpecial("").Count)
+        Assert.True(special.Fetch(CommonLib.SpecialMap.Desktop))
+        Assert.Equal("Desktop", special.NameSpecialMap)
+
+        Dim m As New ClsMap
+        m.Name = "Desk"
+        m.UseSpecialMap = True
+        m.SpecialMapID = CommonLib.SpecialMap.Desktop
+        Assert.True(m.AddNew(), m.ErrorMessage)
+        Assert.Equal(1, m.Sequence)
+        Dim second As New ClsMap With {.Name = "Docs", .Map = "c:\docs"}
+        Assert.True(second.AddNew(), second.ErrorMessage)
+        Assert.Equal(2, second.Sequence)
+
+        Dim list = m.GetListMap("Map.Name = 'desk'")
+        Assert.Equal("Desktop", list(0)("MapSpecialNameSpecialMap"))
+        m.Name = "My desk"
+        Assert.True(m.Update(), m.ErrorMessage)
+        Dim read As New ClsMap
+        Assert.True(read.Fetch(m.MapID))
+        Assert.Equal("My desk", read.Name)
+        Assert.True(read.UseSpecialMap)
+        Assert.Equal(CLng(CommonLib.SpecialMap.Desktop), read.SpecialMapID)
+        Assert.True(m.Delete())
+        Assert.Equal(1, m.GetListMap("").Count)
+    End Sub
+
+    <Fact>
+    Public Sub SearchSites()
+        Dim s As New ClsSearchRobots
+        s.Name = "Wiki"
+        s.Url = "http://wiki.example/?q="
+        s.AutoLoad = True
+        Assert.True(s.AddNew(), s.ErrorMessage)
+        Assert.True(s.ExistsName("wiki"))
+        s.Description = "Encyclopedia"
+        Assert.True(s.Update(), s.ErrorMessage)
+        Dim list = s.GetListSearchRobots("SearchRobots.Name = 'Wiki'")
+        Assert.Equal("Encyclopedia", list(0)("Description"))
+        Assert.Equal(True, list(0)("AutoLoad"))
+        Assert.True(s.Delete())
+        Assert.False(s.ExistsName("Wiki"))
+    End Sub
+
+    <Fact>
+    Public Sub MultipleSearchesWithTheirSearchItems()
+        Dim ms As New ClsMultipleSearch
+        ms.Name = "Shops"
+        Assert.True(ms.AddNew(), ms.ErrorMessage)
+        Dim link As New ClsMultipleSearch_To_Search
+        link.MultipeSearchID = ms.MultipeSearchID
+        link.SearchID = Guid.NewGuid
+        Assert.True(link.AddNew(), link.ErrorMessage)
+        link.Sequence = 7
+        Assert.True(link.Update(), link.ErrorMessage)
+        Assert.Equal(7, link.GetListMultipleSearch_To_Search("MultipeSearchID = {guid {" & ms.MultipeSearchID.ToString & "}}")(0)("Sequence"))
+
+        ms.Description = "Compare prices"
+        Assert.True(ms.Update(), ms.ErrorMessage)
+        Assert.Equal("Compare prices", ms.GetListMultipleSearch("MultipleSearch.Name = 'shops'")(0)("Description"))
+        Assert.True(link.Delete())
+        Assert.True(ms.Delete())
+        Assert.Equal(0, ms.GetListMultipleSearch("").Count)
+    End Sub
+
+    <Fact>
+    Public Sub FavoriteGroupsAndTheDefaultGroup()
+        Dim ml As New ClsMultipleLink
+        ml.Name = "Morning"
+        Assert.True(ml.AddNew(), ml.ErrorMessage)
+        Dim other As New ClsMultipleLink With {.Name = "Evening", .DefaultValue = True}
+        Assert.True(other.AddNew(), other.ErrorMessage)
+        Assert.Equal(other.MutipleLinkID, ml.GetDefaultID())
+
+        Assert.True(ml.PutDefaultOff())
+        ml.DefaultValue = True
+        Assert.True(ml.Update(), ml.ErrorMessage)
+        Assert.Equal(ml.MutipleLinkID, ml.GetDefaultID())
+        Assert.Equal(1, ml.GetListMultipleLink("MultipleLink.Name = 'morning'").Count)
+        Assert.True(ml.Delete())
+        Assert.Equal(Guid.Empty, ml.GetDefaultID())
+    End Sub
+
+    <Fact>
+    Public Sub Programs()
+        Dim p As New ClsWindowsProgram
+        p.Name = "Editor"
+        p.FileName = "notepad.exe"
+        p.InstallationKey = "KEY-1"
+        Assert.True(p.AddNew(), p.ErrorMessage)
+        p.Arguments = "/a"
+        Assert.True(p.Update(), p.ErrorMessage)
+        Dim read As New ClsWindowsProgram
+        Assert.True(read.Fetch(p.WindowProgramID))
+        Assert.Equal("/a", read.Arguments)
+        Assert.Equal("KEY-1", read.InstallationKey)
+        Assert.Equal(1, p.GetListWindowsProgram("WindowsProgram.Name = 'EDITOR'").Count)
+        Assert.True(p.Delete())
+        Assert.False(read.Fetch(p.WindowProgramID))
+    End Sub
+
+    <Fact>
+    Public Sub NewsFeedsAndTheirItems()
+        Dim r As New ClsRssFeed
+        r.Name = "Paper"
+        r.Url = "http://paper.example/rss"
+        r.RefreshSeconds = 60
+        Assert.True(r.AddNew(), r.ErrorMessage)
+        r.LastUpdate = "today"
+        Assert.True(r.Update(), r.ErrorMessage)
+        Assert.Equal("today", r.GetListRssFeed("RssFeed.Name = 'paper'")(0)("LastUpdate"))
+
+        Dim item As New ClsRssFeedItem
+        item.RssFeedRootID = 3
+        item.title = "Rain"
+        item.guid = "g1"
+        item.exists = True
+        item.CvDate = New Date(2024, 5, 1)
+        Assert.True(item.AddNew(), item.ErrorMessage)
+        Dim rows = item.GetListRssFeedItem("RssFeedRootID = 3 And guid = 'g1'")
+        Assert.Equal(1, rows.Count)
+        Dim id = CLng(rows(0)("RssFeedItemID"))
+        Assert.True(item.Fetch(id))
+        item.Read = True
+        Assert.True(item.Update(), item.ErrorMessage)
+        Assert.Equal(1, item.GetListRssFeedItem("[Read] = -1 And CvDate = #" & New Date(2024, 5, 1).ToShortDateString & "#").Count)
+        Assert.True(item.Delete())
+        Assert.True(r.Delete())
+        Assert.Equal(0, item.GetListRssFeedItem("").Count)
+    End Sub
+
+    <Fact>
+    Public Sub SavedQueriesWithTheirFields()
+        Dim q As New ClsQuery
+        q.QueryName = "Mine"
+        q.RelatedScreen = "Favorites"
+        Assert.True(q.AddNew(), q.ErrorMessage)
+        Assert.True(q.QueryID > 0)
+        Dim f As New ClsQueryField
+        f.QueryID = q.QueryID
+        f.Field = "Name"
+        f.Condition = "Like"
+        f.Value = "news"
+        Assert.True(f.AddNew(), f.ErrorMessage)
+        f.Value = "sport"
+        Assert.True(f.Update(), f.ErrorMessage)
+        Assert.Equal("sport", f.GetListQueryField("QueryID = " & q.QueryID)(0)("Value"))
+        q.QueryName = "Sport"
+        Assert.True(q.Update(), q.ErrorMessage)
+        Assert.Equal(1, q.GetListQuery("QueryName = 'sport' And RelatedScreen = 'Favorites'").Count)
+        Assert.True(f.Delete())
+        Assert.True(q.Delete())
+        Assert.Equal(0, q.GetListQuery("").Count)
+    End Sub
+End Class
