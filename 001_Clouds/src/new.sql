@@ -46,6 +46,30 @@ CREATE TABLE GroupToRssFeed (RssFeedToGroupID GUID PRIMARY KEY COLLATE NOCASE, U
 CREATE TABLE GroupToSearchRobots (SearchRobotToGroupID GUID PRIMARY KEY COLLATE NOCASE, UserGroupID GUID COLLATE NOCASE, SearchRobotsID GUID COLLATE NOCASE);
 CREATE TABLE GroupToWindowsProgram (WindowsProgramToGroupID GUID PRIMARY KEY COLLATE NOCASE, UserGroupID GUID COLLATE NOCASE, WindowProgramID GUID COLLATE NOCASE);
 
+-- The "All items" list: every favorite, news feed, search site, folder, cloud application, multiple
+-- search, favorite group, program and settings page, TypeLink saying which (TypeControl's numbers).
+-- SQLite types the columns of a union by its last Select, so that one reads table columns.
+CREATE VIEW Mix AS
+SELECT PageSpecialID AS MixID, Name, Description, 9 AS TypeLink, NULL AS GroupID, 0 AS PrivateItem, NULL AS UserID FROM PageSpecial
+UNION ALL SELECT WindowProgramID, Name, Description, 8, GroupID, PrivateItem, UserID FROM WindowsProgram
+UNION ALL SELECT MutipleLinkID, Name, Description, 7, GroupID, PrivateItem, UserID FROM MultipleLink
+UNION ALL SELECT MultipeSearchID, Name, Description, 6, GroupID, PrivateItem, UserID FROM MultipleSearch
+UNION ALL SELECT CloudID, Name, Description, 5, GroupID, PrivateItem, UserID FROM Clouds
+UNION ALL SELECT MapID, Name, Description, 4, GroupID, PrivateItem, UserID FROM Map
+UNION ALL SELECT SearchRobotsID, Name, Description, 3, GroupID, PrivateItem, UserID FROM SearchRobots
+UNION ALL SELECT RssFeedID, Name, Description, 2, GroupID, PrivateItem, UserID FROM RssFeed
+UNION ALL SELECT FavoriteID, Name, Description, 1, GroupID, PrivateItem, UserID FROM Favorites;
+-- The rights of the user groups on the items of Mix, for ClsCriteria.
+CREATE VIEW GroupToMix AS
+SELECT UserGroupID, FavoriteID AS MixID FROM GroupToFavorites
+UNION ALL SELECT UserGroupID, RssFeedID FROM GroupToRssFeed
+UNION ALL SELECT UserGroupID, SearchRobotsID FROM GroupToSearchRobots
+UNION ALL SELECT UserGroupID, MapID FROM GroupToMap
+UNION ALL SELECT UserGroupID, CloudID FROM GroupToClouds
+UNION ALL SELECT UserGroupID, MultipeSearchID FROM GroupToMultipleSearch
+UNION ALL SELECT UserGroupID, MutipleLinkID FROM GroupToMultipleLink
+UNION ALL SELECT UserGroupID, WindowProgramID FROM GroupToWindowsProgram;
+
 -- One administrator group with one user whose password is empty, so the first start needs no logon.
 INSERT INTO UserGroups VALUES ('6c1f3b2a-9d4e-4c1b-8a0e-2f5d7c9e1a01', 'Administrators', 'Full rights', -1, -1, -1, 0, -1);
 INSERT INTO Users (UserID, UserGroupID, Name, FirstName, Logon, PassWord) VALUES ('6c1f3b2a-9d4e-4c1b-8a0e-2f5d7c9e1a02', '6c1f3b2a-9d4e-4c1b-8a0e-2f5d7c9e1a01', 'Administrator', '', 'admin', '');
