@@ -230,7 +230,7 @@ Partial Public Class CtrlContactsDetail
             If Not options.Sound Then
                 NorviTia.clsMessageBox.MessageBoxOK(Msg, "Input Error", Window.GetWindow(Me))
             End If
-            speaker.Speak("" & Msg)
+            NorviTia.speaker.Speak("" & Msg)
 
         End If
 

@@ -139,7 +139,7 @@ Partial Public Class CtrlFavoritesSelection
         dvw.Sort = "Sequence"
         LstFavorites.DataContext = dvw
         Me.GrpItems.Items.Clear()
-        Dim dvwgrp As Data.DataView = favorites.GetGroupName()
+        Dim dvwgrp As System.Data.DataView = favorites.GetGroupName()
         ' The group filter is shown only when there are at least two groups. The list always
         ' starts with "Everything" at index 0, so group names begin at index 1.
         If dvwgrp.Count > 1 Then
@@ -275,7 +275,7 @@ Partial Public Class CtrlFavoritesSelection
 
 
     Public ExtraFilter As String = ""
-    Dim dvw As Data.DataView
+    Dim dvw As System.Data.DataView
     ''' <summary>
     ''' Single quotes are doubled to form a DataView RowFilter string literal. For example, O'Neil
     ''' becomes Name like '%O''Neil%'. ExtraFilter, when set, is joined with "and" and must itself
@@ -484,7 +484,7 @@ Partial Public Class CtrlFavoritesSelection
 
         ' This local view hides the dvw field, so building the tiles leaves the alphabetical
         ' list's view unchanged.
-        Dim dvw As Data.DataView = favorites.GetListFavorites("")
+        Dim dvw As System.Data.DataView = favorites.GetListFavorites("")
 
         Dim file_world As String = "./Resources/link.png"
 
@@ -532,7 +532,7 @@ Partial Public Class CtrlFavoritesSelection
         Dim dvwGroups As String = ""
 
         ' Local view, separate from the dvw field used by the list.
-        Dim dvw As Data.DataView = favorites.GetListFavorites("")
+        Dim dvw As System.Data.DataView = favorites.GetListFavorites("")
 
         ' Sorting by group name puts rows of the same group next to each other. The loop below
         ' depends on this to open one parent node per run of equal names.

@@ -88,7 +88,12 @@ Public Class GridMultipleSearch
         End Set
     End Property
     Private _SelectValue As Guid
-    Public WriteOnly Property SelectValue() As Guid
+    Public Property SelectValue() As Guid
+        Get
+            Dim Rv As DataRowView = LstMultipleSearch.SelectedItem
+            If Rv Is Nothing Then Return Guid.Empty
+            Return CType(Rv("MultipeSearchID"), Guid)
+        End Get
         Set(ByVal value As Guid)
             _SelectValue = value
         End Set
@@ -443,7 +448,7 @@ Public Class GridMultipleSearch
         ' MultipleSearch table prefix.
         Temp.Name = "Name"
         Temp.Caption = "Name"
-        Temp.TypeField = ETypeField.Ttext
+        Temp.TypeField = ETypeField.TextField
         Allfields.Add(Temp)
 
         Dim GroupList As New ArrayList
@@ -461,20 +466,20 @@ Public Class GridMultipleSearch
         Temp = New ClsFieldsSearch
         Temp.Name = "MultipleSearch.GroupID"
         Temp.Caption = "Group"
-        Temp.TypeField = ETypeField.Tlist
+        Temp.TypeField = ETypeField.ComboBoxField
         Temp.CmbValueList = GroupList
         Allfields.Add(Temp)
 
         Temp = New ClsFieldsSearch
         Temp.Name = "NeverClose"
         Temp.Caption = "Never close this tab"
-        Temp.TypeField = ETypeField.TBoolean
+        Temp.TypeField = ETypeField.BooleanField
         Allfields.Add(Temp)
 
         Temp = New ClsFieldsSearch
         Temp.Name = "RemoveTabs"
         Temp.Caption = "Remove Tabs Before Open"
-        Temp.TypeField = ETypeField.TBoolean
+        Temp.TypeField = ETypeField.BooleanField
         Allfields.Add(Temp)
 
 

@@ -241,7 +241,7 @@ Partial Public Class CtrlCloudsSelection
             Case viewLayout.Alfabet
                 If LstClouds.SelectedIndex <> -1 Then
                     drvw = LstClouds.SelectedItem
-                    Return ClsGuid.ToGuid(drvw.Item("CloudID"))
+                    Return New Guid(ClsGuid.ToGuid(drvw.Item("CloudID")))
                 End If
             Case viewLayout.Tree
                 TProwview = TrvClouds.SelectedItem
