@@ -145,4 +145,27 @@ Public Class ClsClouds
         Return Execute("Delete From Clouds Where CloudID = @CloudID", ErrorMessage, Parameter("CloudID", OleDbType.Guid, CloudID))
     End Function
 
+    Public Sub Clear()
+        CloudID = Guid.Empty
+        Name = ""
+        Description = ""
+        Url = ""
+        GroupID = Guid.Empty
+        UserID = Guid.Empty
+        PrivateItem = False
+        Sequence = 0
+        NeverClose = False
+        DefaultBrowser = False
+        Logon = ""
+        PassWord = ""
+        Hint = ""
+        LogonHTMLFiekd = ""
+        PasswordHTMLFiekd = ""
+        ShowLogonScreen = False
+        NavigationHide = False
+        ConfirmationBeforeClose = False
+        PopupBlocker = False
+        PopupInNewTab = False
+        SecuredConnection = False
+    End Sub
 End Class

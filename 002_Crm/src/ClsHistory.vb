@@ -68,4 +68,13 @@ Public Class ClsHistory
     Public Function Delete() As Boolean
         Return Execute("Delete From History Where HistoryID = @HistoryID", ErrorMessage, Parameter("HistoryID", OleDbType.Guid, HistoryID))
     End Function
+
+    Public Sub Clear()
+        HistoryID = Guid.Empty
+        Url = ""
+        NameUrl = ""
+        NavigateDate = Nothing
+        NavigateDateBack = Nothing
+        UserID = Guid.Empty
+    End Sub
 End Class

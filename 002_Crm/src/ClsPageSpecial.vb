@@ -59,4 +59,13 @@ Public Class ClsPageSpecial
     Public Function Update() As Boolean
         Return Execute(UpdateSql("PageSpecial", Parameters()), ErrorMessage, Parameters())
     End Function
+
+    Public Sub Clear()
+        PageSpecialID = Guid.Empty
+        Name = ""
+        Code = ""
+        Description = ""
+        Sequence = 0
+        Rights = ""
+    End Sub
 End Class

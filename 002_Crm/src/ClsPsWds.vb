@@ -72,4 +72,13 @@ Public Class ClsPsWds
     Public Function Delete() As Boolean
         Return Execute("Delete From PsWds Where PsWdID = @PsWdID", ErrorMessage, Parameter("PsWdID", OleDbType.Guid, PsWdID))
     End Function
+
+    Public Sub Clear()
+        PsWdID = Guid.Empty
+        PassWordName = ""
+        LogonID = ""
+        Pswd = ""
+        Hint = ""
+        UserID = Guid.Empty
+    End Sub
 End Class

@@ -91,4 +91,19 @@ Public Class ClsSearch
     Public Function Delete() As Boolean
         Return Execute("Delete From Search Where SearchID = @SearchID", ErrorMessage, Parameter("SearchID", OleDbType.Guid, SearchID))
     End Function
+
+    Public Sub Clear()
+        SearchID = Guid.Empty
+        Name = ""
+        Description = ""
+        Url = ""
+        Google = False
+        Logon = ""
+        PassWord = ""
+        Hint = ""
+        LogonHTMLFiekd = ""
+        PasswordHTMLFiekd = ""
+        ShowLogonScreen = False
+        Checked = False
+    End Sub
 End Class

@@ -133,4 +133,44 @@ Public Class ClsUsers
     Public Function Delete() As Boolean
         Return Execute("Delete From Users Where UserID = @UserID", ErrorMessage, Parameter("UserID", OleDbType.Guid, UserID))
     End Function
+
+    ''' <summary>
+    ''' True, with that user fetched, when a user has this logon (in any case) and this password.
+    ''' </summary>
+    Public Function CheckLogon(ByVal Logon As String, ByVal PassWord As String) As Boolean
+        Dim Found = ClsGlobal.Query("Select UserID, PassWord From Users Where Logon = @Logon", Parameter("Logon", OleDbType.VarWChar, Logon))
+        For Each Row As DataRowView In Found
+            If Row("PassWord").ToString = PassWord Then Return Fetch(CType(Row("UserID"), Guid))
+        Next
+        Return False
+    End Function
+
+    Public Sub Clear()
+        UserID = Guid.Empty
+        UserGroupID = Guid.Empty
+        Name = ""
+        FirstName = ""
+        Logon = ""
+        PassWord = ""
+        Email = ""
+        SecondEmail = ""
+        Street = ""
+        Zip = ""
+        City = ""
+        State = ""
+        Country = ""
+        MobilePhone = ""
+        PhoneWork = ""
+        PhoneHome = ""
+        Fax = ""
+        WebsiteProf = ""
+        WebsiteHome = ""
+        CompanyName = ""
+        JobTitle = ""
+        Free1 = ""
+        Free2 = ""
+        Free3 = ""
+        Free4 = ""
+        Free5 = ""
+    End Sub
 End Class

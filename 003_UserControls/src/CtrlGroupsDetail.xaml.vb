@@ -1,0 +1,17 @@
+''' <summary>
+''' The form of a category (ClsGroups), hosted by ScrGroupsDetail.
+''' </summary>
+Public Class CtrlGroupsDetail
+    Public Property Groups As Crm.ClsGroups
+
+    Public Sub New()
+        InitializeComponent()
+        Describe("Category", "GroupID", TxtGroupName)
+    End Sub
+
+    Protected Overrides ReadOnly Property Record As Object
+        Get
+            Return Groups
+        End Get
+    End Property
+End Class
