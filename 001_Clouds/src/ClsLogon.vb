@@ -8,17 +8,17 @@ Public Class ClsLogon
             If LogonID <> "" Then
                 Brw.TBLogon.Visibility = Visibility.Visible
                 Brw.LblLogon.Visibility = Visibility.Visible
-                Brw.txtCopyLogon.Visibility = Windows.Visibility.Visible
+                Brw.txtCopyLogon.Visibility = System.Windows.Visibility.Visible
             Else
                 Brw.TBLogon.Visibility = Visibility.Collapsed
                 Brw.LblLogon.Visibility = Visibility.Collapsed
-                Brw.txtCopyLogon.Visibility = Windows.Visibility.Collapsed
+                Brw.txtCopyLogon.Visibility = System.Windows.Visibility.Collapsed
 
             End If
             If LogonPassWord <> "" Then
-                Brw.txtCopyPassWord.Visibility = Windows.Visibility.Visible
+                Brw.txtCopyPassWord.Visibility = System.Windows.Visibility.Visible
             Else
-                Brw.txtCopyPassWord.Visibility = Windows.Visibility.Collapsed
+                Brw.txtCopyPassWord.Visibility = System.Windows.Visibility.Collapsed
 
             End If
             If value = True Then

@@ -1194,11 +1194,11 @@ Public Class CtrlInternet
     ''' time it opens.
     ''' </summary>
     Private Sub WindowsFormsHost1_MouseEnter(ByVal sender As Object, ByVal e As System.Windows.RoutedEventArgs) Handles BtnUserData.Click
-        If Me.PnlPersonData.Visibility <> Windows.Visibility.Visible Then
-            Me.PnlPersonData.Visibility = Windows.Visibility.Visible
+        If Me.PnlPersonData.Visibility <> System.Windows.Visibility.Visible Then
+            Me.PnlPersonData.Visibility = System.Windows.Visibility.Visible
             FillinpersonalLog()
         Else
-            Me.PnlPersonData.Visibility = Windows.Visibility.Collapsed
+            Me.PnlPersonData.Visibility = System.Windows.Visibility.Collapsed
         End If
     End Sub
     Public Sub UserDataClick(ByVal sender As Object, ByVal e As EventArgs)
@@ -1209,7 +1209,7 @@ Public Class CtrlInternet
     End Sub
 
     Private Sub HidePanel(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles FixHPHide.Click
-        Me.PnlPersonData.Visibility = Windows.Visibility.Collapsed
+        Me.PnlPersonData.Visibility = System.Windows.Visibility.Collapsed
     End Sub
 
     Private Sub editpersonalData(ByVal sender As Object, ByVal e As System.Windows.RoutedEventArgs) Handles FixHPEdit.Click
@@ -1250,7 +1250,7 @@ Public Class CtrlInternet
                 tpl = New TextBlock
                 tpl.Margin = New Thickness(5)
                 Hp = New Documents.Hyperlink
-                tpl.VerticalAlignment = Windows.VerticalAlignment.Center
+                tpl.VerticalAlignment = System.Windows.VerticalAlignment.Center
                 ' Neither the TextBlock nor the link can take focus, so a click leaves focus where
                 ' SendKeys is to type.
                 tpl.Focusable = False
@@ -1266,7 +1266,7 @@ Public Class CtrlInternet
                 tpl = New TextBlock
                 tpl.Margin = New Thickness(5)
                 Hp = New Documents.Hyperlink
-                tpl.VerticalAlignment = Windows.VerticalAlignment.Center
+                tpl.VerticalAlignment = System.Windows.VerticalAlignment.Center
                 tpl.Focusable = False
                 tpl.Inlines.Add(Hp)
                 Hp.Tag = objPersonalData.Name
@@ -1280,7 +1280,7 @@ Public Class CtrlInternet
                 tpl = New TextBlock
                 tpl.Margin = New Thickness(5)
                 Hp = New Documents.Hyperlink
-                tpl.VerticalAlignment = Windows.VerticalAlignment.Center
+                tpl.VerticalAlignment = System.Windows.VerticalAlignment.Center
                 tpl.Focusable = False
                 tpl.Inlines.Add(Hp)
                 Hp.Tag = objPersonalData.FirstName
@@ -1294,7 +1294,7 @@ Public Class CtrlInternet
                 tpl = New TextBlock
                 tpl.Margin = New Thickness(5)
                 Hp = New Documents.Hyperlink
-                tpl.VerticalAlignment = Windows.VerticalAlignment.Center
+                tpl.VerticalAlignment = System.Windows.VerticalAlignment.Center
                 tpl.Focusable = False
                 tpl.Inlines.Add(Hp)
                 Hp.Tag = objPersonalData.PassWord
@@ -1308,7 +1308,7 @@ Public Class CtrlInternet
                 tpl = New TextBlock
                 tpl.Margin = New Thickness(5)
                 Hp = New Documents.Hyperlink
-                tpl.VerticalAlignment = Windows.VerticalAlignment.Center
+                tpl.VerticalAlignment = System.Windows.VerticalAlignment.Center
                 tpl.Focusable = False
                 tpl.Inlines.Add(Hp)
                 Hp.Tag = objPersonalData.Email
@@ -1322,7 +1322,7 @@ Public Class CtrlInternet
                 tpl = New TextBlock
                 tpl.Margin = New Thickness(5)
                 Hp = New Documents.Hyperlink
-                tpl.VerticalAlignment = Windows.VerticalAlignment.Center
+                tpl.VerticalAlignment = System.Windows.VerticalAlignment.Center
                 tpl.Focusable = False
                 tpl.Inlines.Add(Hp)
                 Hp.Tag = objPersonalData.SecondEmail
@@ -1336,7 +1336,7 @@ Public Class CtrlInternet
                 tpl = New TextBlock
                 tpl.Margin = New Thickness(5)
                 Hp = New Documents.Hyperlink
-                tpl.VerticalAlignment = Windows.VerticalAlignment.Center
+                tpl.VerticalAlignment = System.Windows.VerticalAlignment.Center
                 tpl.Focusable = False
                 tpl.Inlines.Add(Hp)
                 Hp.Tag = objPersonalData.Street
@@ -1350,7 +1350,7 @@ Public Class CtrlInternet
                 tpl = New TextBlock
                 tpl.Margin = New Thickness(5)
                 Hp = New Documents.Hyperlink
-                tpl.VerticalAlignment = Windows.VerticalAlignment.Center
+                tpl.VerticalAlignment = System.Windows.VerticalAlignment.Center
                 tpl.Focusable = False
                 tpl.Inlines.Add(Hp)
                 Hp.Tag = objPersonalData.Zip
@@ -1364,7 +1364,7 @@ Public Class CtrlInternet
                 tpl = New TextBlock
                 tpl.Margin = New Thickness(5)
                 Hp = New Documents.Hyperlink
-                tpl.VerticalAlignment = Windows.VerticalAlignment.Center
+                tpl.VerticalAlignment = System.Windows.VerticalAlignment.Center
                 tpl.Focusable = False
                 tpl.Inlines.Add(Hp)
                 Hp.Tag = objPersonalData.City
@@ -1378,7 +1378,7 @@ Public Class CtrlInternet
                 tpl = New TextBlock
                 tpl.Margin = New Thickness(5)
                 Hp = New Documents.Hyperlink
-                tpl.VerticalAlignment = Windows.VerticalAlignment.Center
+                tpl.VerticalAlignment = System.Windows.VerticalAlignment.Center
                 tpl.Focusable = False
                 tpl.Inlines.Add(Hp)
                 Hp.Tag = objPersonalData.State
@@ -1392,7 +1392,7 @@ Public Class CtrlInternet
                 tpl = New TextBlock
                 tpl.Margin = New Thickness(5)
                 Hp = New Documents.Hyperlink
-                tpl.VerticalAlignment = Windows.VerticalAlignment.Center
+                tpl.VerticalAlignment = System.Windows.VerticalAlignment.Center
                 tpl.Focusable = False
                 tpl.Inlines.Add(Hp)
                 Hp.Tag = objPersonalData.Country
@@ -1406,7 +1406,7 @@ Public Class CtrlInternet
                 tpl = New TextBlock
                 tpl.Margin = New Thickness(5)
                 Hp = New Documents.Hyperlink
-                tpl.VerticalAlignment = Windows.VerticalAlignment.Center
+                tpl.VerticalAlignment = System.Windows.VerticalAlignment.Center
                 tpl.Focusable = False
                 tpl.Inlines.Add(Hp)
                 Hp.Tag = objPersonalData.MobilePhone
@@ -1420,7 +1420,7 @@ Public Class CtrlInternet
                 tpl = New TextBlock
                 tpl.Margin = New Thickness(5)
                 Hp = New Documents.Hyperlink
-                tpl.VerticalAlignment = Windows.VerticalAlignment.Center
+                tpl.VerticalAlignment = System.Windows.VerticalAlignment.Center
                 tpl.Focusable = False
                 tpl.Inlines.Add(Hp)
                 Hp.Tag = objPersonalData.PhoneWork
@@ -1434,7 +1434,7 @@ Public Class CtrlInternet
                 tpl = New TextBlock
                 tpl.Margin = New Thickness(5)
                 Hp = New Documents.Hyperlink
-                tpl.VerticalAlignment = Windows.VerticalAlignment.Center
+                tpl.VerticalAlignment = System.Windows.VerticalAlignment.Center
                 tpl.Focusable = False
                 tpl.Inlines.Add(Hp)
                 Hp.Tag = objPersonalData.PhoneHome
@@ -1448,7 +1448,7 @@ Public Class CtrlInternet
                 tpl = New TextBlock
                 tpl.Margin = New Thickness(5)
                 Hp = New Documents.Hyperlink
-                tpl.VerticalAlignment = Windows.VerticalAlignment.Center
+                tpl.VerticalAlignment = System.Windows.VerticalAlignment.Center
                 tpl.Focusable = False
                 tpl.Inlines.Add(Hp)
                 Hp.Tag = objPersonalData.Fax
@@ -1462,7 +1462,7 @@ Public Class CtrlInternet
                 tpl = New TextBlock
                 tpl.Margin = New Thickness(5)
                 Hp = New Documents.Hyperlink
-                tpl.VerticalAlignment = Windows.VerticalAlignment.Center
+                tpl.VerticalAlignment = System.Windows.VerticalAlignment.Center
                 tpl.Focusable = False
                 tpl.Inlines.Add(Hp)
                 Hp.Tag = objPersonalData.Free1
@@ -1476,7 +1476,7 @@ Public Class CtrlInternet
                 tpl = New TextBlock
                 tpl.Margin = New Thickness(5)
                 Hp = New Documents.Hyperlink
-                tpl.VerticalAlignment = Windows.VerticalAlignment.Center
+                tpl.VerticalAlignment = System.Windows.VerticalAlignment.Center
                 tpl.Focusable = False
                 tpl.Inlines.Add(Hp)
                 Hp.Tag = objPersonalData.Free2
@@ -1490,7 +1490,7 @@ Public Class CtrlInternet
                 tpl = New TextBlock
                 tpl.Margin = New Thickness(5)
                 Hp = New Documents.Hyperlink
-                tpl.VerticalAlignment = Windows.VerticalAlignment.Center
+                tpl.VerticalAlignment = System.Windows.VerticalAlignment.Center
                 tpl.Focusable = False
                 tpl.Inlines.Add(Hp)
                 Hp.Tag = objPersonalData.Free3
@@ -1504,7 +1504,7 @@ Public Class CtrlInternet
                 tpl = New TextBlock
                 tpl.Margin = New Thickness(5)
                 Hp = New Documents.Hyperlink
-                tpl.VerticalAlignment = Windows.VerticalAlignment.Center
+                tpl.VerticalAlignment = System.Windows.VerticalAlignment.Center
                 tpl.Focusable = False
                 tpl.Inlines.Add(Hp)
                 Hp.Tag = objPersonalData.Free4
@@ -1518,7 +1518,7 @@ Public Class CtrlInternet
                 tpl = New TextBlock
                 tpl.Margin = New Thickness(5)
                 Hp = New Documents.Hyperlink
-                tpl.VerticalAlignment = Windows.VerticalAlignment.Center
+                tpl.VerticalAlignment = System.Windows.VerticalAlignment.Center
                 tpl.Focusable = False
                 tpl.Inlines.Add(Hp)
                 Hp.Tag = objPersonalData.Free5
@@ -1532,7 +1532,7 @@ Public Class CtrlInternet
                 tpl = New TextBlock
                 tpl.Margin = New Thickness(5)
                 Hp = New Documents.Hyperlink
-                tpl.VerticalAlignment = Windows.VerticalAlignment.Center
+                tpl.VerticalAlignment = System.Windows.VerticalAlignment.Center
                 tpl.Focusable = False
                 tpl.Inlines.Add(Hp)
                 Hp.Tag = objPersonalData.WebsiteProf
@@ -1546,7 +1546,7 @@ Public Class CtrlInternet
                 tpl = New TextBlock
                 tpl.Margin = New Thickness(5)
                 Hp = New Documents.Hyperlink
-                tpl.VerticalAlignment = Windows.VerticalAlignment.Center
+                tpl.VerticalAlignment = System.Windows.VerticalAlignment.Center
                 tpl.Focusable = False
                 tpl.Inlines.Add(Hp)
                 Hp.Tag = objPersonalData.WebsiteHome
@@ -1562,7 +1562,7 @@ Public Class CtrlInternet
                 tpl = New TextBlock
                 tpl.Margin = New Thickness(5)
                 Hp = New Documents.Hyperlink
-                tpl.VerticalAlignment = Windows.VerticalAlignment.Center
+                tpl.VerticalAlignment = System.Windows.VerticalAlignment.Center
                 tpl.Focusable = False
                 tpl.Inlines.Add(Hp)
                 Hp.Tag = objPersonalData.CompanyName
@@ -1577,7 +1577,7 @@ Public Class CtrlInternet
                 tpl = New TextBlock
                 tpl.Margin = New Thickness(5)
                 Hp = New Documents.Hyperlink
-                tpl.VerticalAlignment = Windows.VerticalAlignment.Center
+                tpl.VerticalAlignment = System.Windows.VerticalAlignment.Center
                 tpl.Focusable = False
                 tpl.Inlines.Add(Hp)
                 Hp.Tag = objPersonalData.JobTitle
@@ -1663,7 +1663,7 @@ Public Class CtrlInternet
         If upl.uploadok Then
             If clsMessageBox.MessageBoxYesNo("Do you want to see your cloud website with a link in the Albatross browser and in the webportal.example website?", "Check site", Window.GetWindow(Me)) = True Then
                 RaiseEvent RedirectNavigating(upl.hyperlinkwebsite, "", "", UniqueIdentifier, False)
-                RaiseEvent RedirectNavigating(upl.HyperlinkNameNorvoTia, "", "", UniqueIdentifier, False)
+                RaiseEvent RedirectNavigating(upl.HyperlinkNameAPTools, "", "", UniqueIdentifier, False)
             End If
         End If
 
@@ -1747,12 +1747,12 @@ Public Class CtrlInternet
         webCloudLoading = False
     End Sub
         Public Sub PanelWebCloudInVisible()
-            brdWebCloud.Visibility = Windows.Visibility.Collapsed
-            CtrlWebCloud.Visibility = Windows.Visibility.Collapsed
+            brdWebCloud.Visibility = System.Windows.Visibility.Collapsed
+            CtrlWebCloud.Visibility = System.Windows.Visibility.Collapsed
     End Sub
         Public Sub PanelWebCloudVisible()
-            brdWebCloud.Visibility = Windows.Visibility.Visible
-            CtrlWebCloud.Visibility = Windows.Visibility.Visible
+            brdWebCloud.Visibility = System.Windows.Visibility.Visible
+            CtrlWebCloud.Visibility = System.Windows.Visibility.Visible
     End Sub
     Private Sub BtnWebCloud_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles BtnWebCloud.Click
         WaitingCtl.Start()

@@ -118,14 +118,14 @@ Partial Public Class Main
     ''' The start page and the tab control share a grid column; exactly one of them is visible.
     ''' </summary>
     Private Sub AllClosed() Handles ColTabItems.Notabs
-        stpBox.Visibility = Windows.Visibility.Visible
-        TblBasic.Visibility = Windows.Visibility.Hidden
+        stpBox.Visibility = System.Windows.Visibility.Visible
+        TblBasic.Visibility = System.Windows.Visibility.Hidden
     End Sub
 
 
     Private Sub MoreAsOne() Handles ColTabItems.moreasOne
-        stpBox.Visibility = Windows.Visibility.Hidden
-        TblBasic.Visibility = Windows.Visibility.Visible
+        stpBox.Visibility = System.Windows.Visibility.Hidden
+        TblBasic.Visibility = System.Windows.Visibility.Visible
     End Sub
 
 
@@ -154,7 +154,7 @@ Partial Public Class Main
     ''' reloaded when its Refresh flag is set, and the flag is cleared after the reload.
     ''' </summary>
     Public Sub MakeViewStateContacts()
-        If ActiveSearch = ActiveSearchSelectction.Contacts And DpSelection.Visibility = Windows.Visibility.Visible And Refresh.Refresh_Contacts = False Then
+        If ActiveSearch = ActiveSearchSelectction.Contacts And DpSelection.Visibility = System.Windows.Visibility.Visible And Refresh.Refresh_Contacts = False Then
             Return
         End If
         If ContactsSelection Is Nothing Then
@@ -164,8 +164,8 @@ Partial Public Class Main
             ContactsSelection.Load()
             Refresh.Refresh_Contacts = False
         End If
-        DpSelection.Visibility = Windows.Visibility.Visible
-        ContactsSelection.Visibility = Windows.Visibility.Visible
+        DpSelection.Visibility = System.Windows.Visibility.Visible
+        ContactsSelection.Visibility = System.Windows.Visibility.Visible
 
         ' The border holds one child, so the control is swapped only when a different panel was
         ' active.
@@ -177,8 +177,8 @@ Partial Public Class Main
         ' panel is hidden.
         ColSelection.Width = Me.MenuWidth
 
-        If DpSelection.Visibility = Windows.Visibility.Hidden Then
-            DpSelection.Visibility = Windows.Visibility.Visible
+        If DpSelection.Visibility = System.Windows.Visibility.Hidden Then
+            DpSelection.Visibility = System.Windows.Visibility.Visible
         End If
         ContactsSelection.setFocusText()
         ' Set last, so the comparison above still sees the previously active panel.
@@ -192,8 +192,8 @@ Partial Public Class Main
     Public Sub ContactsClose() Handles ContactsSelection.ClickClose
 
         Me.MenuWidth = ColSelection.Width
-        DpSelection.Visibility = Windows.Visibility.Hidden
-        ContactsSelection.Visibility = Windows.Visibility.Hidden
+        DpSelection.Visibility = System.Windows.Visibility.Hidden
+        ContactsSelection.Visibility = System.Windows.Visibility.Hidden
         ColSelection.Width = New GridLength(0)
     End Sub
 
@@ -206,8 +206,8 @@ Partial Public Class Main
         ' lost on reopen.
         If options.HidePanels Then
             ColSelection.Width = New GridLength(0)
-            DpSelection.Visibility = Windows.Visibility.Hidden
-            ContactsSelection.Visibility = Windows.Visibility.Hidden
+            DpSelection.Visibility = System.Windows.Visibility.Hidden
+            ContactsSelection.Visibility = System.Windows.Visibility.Hidden
         End If
         openContactsSelection(ContactsID)
     End Sub
@@ -223,7 +223,7 @@ Partial Public Class Main
     End Sub
 
     Public Sub MakeViewStateSearchRobots()
-        If ActiveSearch = ActiveSearchSelectction.SearchRobots And DpSelection.Visibility = Windows.Visibility.Visible And Refresh.Refresh_SearchRobots = False Then
+        If ActiveSearch = ActiveSearchSelectction.SearchRobots And DpSelection.Visibility = System.Windows.Visibility.Visible And Refresh.Refresh_SearchRobots = False Then
             Return
         End If
         If SearchRobotsSelection Is Nothing Then
@@ -233,8 +233,8 @@ Partial Public Class Main
             SearchRobotsSelection.Load()
             Refresh.Refresh_SearchRobots = False
         End If
-        DpSelection.Visibility = Windows.Visibility.Visible
-        SearchRobotsSelection.Visibility = Windows.Visibility.Visible
+        DpSelection.Visibility = System.Windows.Visibility.Visible
+        SearchRobotsSelection.Visibility = System.Windows.Visibility.Visible
 
         If ActiveSearch <> ActiveSearchSelectction.SearchRobots Then
             BrdNavigate.Child = SearchRobotsSelection
@@ -242,8 +242,8 @@ Partial Public Class Main
 
         ColSelection.Width = Me.MenuWidth
 
-        If DpSelection.Visibility = Windows.Visibility.Hidden Then
-            DpSelection.Visibility = Windows.Visibility.Visible
+        If DpSelection.Visibility = System.Windows.Visibility.Hidden Then
+            DpSelection.Visibility = System.Windows.Visibility.Visible
         End If
         SearchRobotsSelection.setFocusText()
         ActiveSearch = ActiveSearchSelectction.SearchRobots
@@ -252,8 +252,8 @@ Partial Public Class Main
     Public Sub SearchRobotsClose() Handles SearchRobotsSelection.ClickClose
 
         Me.MenuWidth = ColSelection.Width
-        DpSelection.Visibility = Windows.Visibility.Hidden
-        SearchRobotsSelection.Visibility = Windows.Visibility.Hidden
+        DpSelection.Visibility = System.Windows.Visibility.Hidden
+        SearchRobotsSelection.Visibility = System.Windows.Visibility.Hidden
         ColSelection.Width = New GridLength(0)
     End Sub
 
@@ -265,8 +265,8 @@ Partial Public Class Main
     Private Sub SearchRobotsSelect(ByVal SearchRobotsID As System.Guid) Handles SearchRobotsSelection.ClickItem
         If options.HidePanels Then
             ColSelection.Width = New GridLength(0)
-            DpSelection.Visibility = Windows.Visibility.Hidden
-            SearchRobotsSelection.Visibility = Windows.Visibility.Hidden
+            DpSelection.Visibility = System.Windows.Visibility.Hidden
+            SearchRobotsSelection.Visibility = System.Windows.Visibility.Hidden
         End If
         openSearchRobotsSelection(SearchRobotsID)
     End Sub
@@ -282,7 +282,7 @@ Partial Public Class Main
     End Sub
 
     Public Sub MakeViewStateMultipleSearch()
-        If ActiveSearch = ActiveSearchSelectction.MultipleSearch And DpSelection.Visibility = Windows.Visibility.Visible And Refresh.Refresh_MultipleSearch = False Then
+        If ActiveSearch = ActiveSearchSelectction.MultipleSearch And DpSelection.Visibility = System.Windows.Visibility.Visible And Refresh.Refresh_MultipleSearch = False Then
             Return
         End If
         If MultipleSearchSelection Is Nothing Then
@@ -292,8 +292,8 @@ Partial Public Class Main
             MultipleSearchSelection.Load()
             Refresh.Refresh_MultipleSearch = False
         End If
-        DpSelection.Visibility = Windows.Visibility.Visible
-        MultipleSearchSelection.Visibility = Windows.Visibility.Visible
+        DpSelection.Visibility = System.Windows.Visibility.Visible
+        MultipleSearchSelection.Visibility = System.Windows.Visibility.Visible
 
         If ActiveSearch <> ActiveSearchSelectction.MultipleSearch Then
             BrdNavigate.Child = MultipleSearchSelection
@@ -301,8 +301,8 @@ Partial Public Class Main
 
         ColSelection.Width = Me.MenuWidth
 
-        If DpSelection.Visibility = Windows.Visibility.Hidden Then
-            DpSelection.Visibility = Windows.Visibility.Visible
+        If DpSelection.Visibility = System.Windows.Visibility.Hidden Then
+            DpSelection.Visibility = System.Windows.Visibility.Visible
         End If
         MultipleSearchSelection.setFocusText()
         ActiveSearch = ActiveSearchSelectction.MultipleSearch
@@ -311,8 +311,8 @@ Partial Public Class Main
     Public Sub MultipleSearchClose() Handles MultipleSearchSelection.ClickClose
 
         Me.MenuWidth = ColSelection.Width
-        DpSelection.Visibility = Windows.Visibility.Hidden
-        MultipleSearchSelection.Visibility = Windows.Visibility.Hidden
+        DpSelection.Visibility = System.Windows.Visibility.Hidden
+        MultipleSearchSelection.Visibility = System.Windows.Visibility.Hidden
         ColSelection.Width = New GridLength(0)
     End Sub
 
@@ -324,8 +324,8 @@ Partial Public Class Main
     Private Sub MultipleSearchSelect(ByVal MultipleSearchID As System.Guid) Handles MultipleSearchSelection.ClickItem
         If options.HidePanels Then
             ColSelection.Width = New GridLength(0)
-            DpSelection.Visibility = Windows.Visibility.Hidden
-            MultipleSearchSelection.Visibility = Windows.Visibility.Hidden
+            DpSelection.Visibility = System.Windows.Visibility.Hidden
+            MultipleSearchSelection.Visibility = System.Windows.Visibility.Hidden
         End If
         openMultipleSearchSelection(MultipleSearchID)
     End Sub
@@ -341,7 +341,7 @@ Partial Public Class Main
     End Sub
 
     Public Sub MakeViewStateClouds()
-        If ActiveSearch = ActiveSearchSelectction.Clouds And DpSelection.Visibility = Windows.Visibility.Visible And Refresh.Refresh_Clouds = False Then
+        If ActiveSearch = ActiveSearchSelectction.Clouds And DpSelection.Visibility = System.Windows.Visibility.Visible And Refresh.Refresh_Clouds = False Then
             Return
         End If
         If CloudsSelection Is Nothing Then
@@ -351,8 +351,8 @@ Partial Public Class Main
             CloudsSelection.Load()
             Refresh.Refresh_Clouds = False
         End If
-        DpSelection.Visibility = Windows.Visibility.Visible
-        CloudsSelection.Visibility = Windows.Visibility.Visible
+        DpSelection.Visibility = System.Windows.Visibility.Visible
+        CloudsSelection.Visibility = System.Windows.Visibility.Visible
 
         If ActiveSearch <> ActiveSearchSelectction.Clouds Then
             BrdNavigate.Child = CloudsSelection
@@ -360,8 +360,8 @@ Partial Public Class Main
 
         ColSelection.Width = Me.MenuWidth
 
-        If DpSelection.Visibility = Windows.Visibility.Hidden Then
-            DpSelection.Visibility = Windows.Visibility.Visible
+        If DpSelection.Visibility = System.Windows.Visibility.Hidden Then
+            DpSelection.Visibility = System.Windows.Visibility.Visible
         End If
         CloudsSelection.setFocusText()
         ActiveSearch = ActiveSearchSelectction.Clouds
@@ -370,8 +370,8 @@ Partial Public Class Main
     Public Sub CloudsClose() Handles CloudsSelection.ClickClose
 
         Me.MenuWidth = ColSelection.Width
-        DpSelection.Visibility = Windows.Visibility.Hidden
-        CloudsSelection.Visibility = Windows.Visibility.Hidden
+        DpSelection.Visibility = System.Windows.Visibility.Hidden
+        CloudsSelection.Visibility = System.Windows.Visibility.Hidden
         ColSelection.Width = New GridLength(0)
     End Sub
 
@@ -383,8 +383,8 @@ Partial Public Class Main
     Private Sub CloudsSelect(ByVal CloudsID As System.Guid) Handles CloudsSelection.ClickItem
         If options.HidePanels Then
             ColSelection.Width = New GridLength(0)
-            DpSelection.Visibility = Windows.Visibility.Hidden
-            CloudsSelection.Visibility = Windows.Visibility.Hidden
+            DpSelection.Visibility = System.Windows.Visibility.Hidden
+            CloudsSelection.Visibility = System.Windows.Visibility.Hidden
         End If
         openCloudsSelection(CloudsID)
     End Sub
@@ -400,7 +400,7 @@ Partial Public Class Main
     End Sub
 
     Public Sub MakeViewStateFavorites()
-        If ActiveSearch = ActiveSearchSelectction.Favorites And DpSelection.Visibility = Windows.Visibility.Visible And Refresh.Refresh_Favorites = False Then
+        If ActiveSearch = ActiveSearchSelectction.Favorites And DpSelection.Visibility = System.Windows.Visibility.Visible And Refresh.Refresh_Favorites = False Then
             Return
         End If
         If FavoritesSelection Is Nothing Then
@@ -410,8 +410,8 @@ Partial Public Class Main
             FavoritesSelection.Load()
             Refresh.Refresh_Favorites = False
         End If
-        DpSelection.Visibility = Windows.Visibility.Visible
-        FavoritesSelection.Visibility = Windows.Visibility.Visible
+        DpSelection.Visibility = System.Windows.Visibility.Visible
+        FavoritesSelection.Visibility = System.Windows.Visibility.Visible
 
         If ActiveSearch <> ActiveSearchSelectction.Favorites Then
             BrdNavigate.Child = FavoritesSelection
@@ -419,8 +419,8 @@ Partial Public Class Main
 
         ColSelection.Width = Me.MenuWidth
 
-        If DpSelection.Visibility = Windows.Visibility.Hidden Then
-            DpSelection.Visibility = Windows.Visibility.Visible
+        If DpSelection.Visibility = System.Windows.Visibility.Hidden Then
+            DpSelection.Visibility = System.Windows.Visibility.Visible
         End If
         FavoritesSelection.setFocusText()
         ActiveSearch = ActiveSearchSelectction.Favorites
@@ -429,8 +429,8 @@ Partial Public Class Main
     Public Sub FavoritesClose() Handles FavoritesSelection.ClickClose
 
         Me.MenuWidth = ColSelection.Width
-        DpSelection.Visibility = Windows.Visibility.Hidden
-        FavoritesSelection.Visibility = Windows.Visibility.Hidden
+        DpSelection.Visibility = System.Windows.Visibility.Hidden
+        FavoritesSelection.Visibility = System.Windows.Visibility.Hidden
         ColSelection.Width = New GridLength(0)
     End Sub
 
@@ -442,8 +442,8 @@ Partial Public Class Main
     Private Sub FavoritesSelect(ByVal FavoritesID As System.Guid) Handles FavoritesSelection.ClickItem
         If options.HidePanels Then
             ColSelection.Width = New GridLength(0)
-            DpSelection.Visibility = Windows.Visibility.Hidden
-            FavoritesSelection.Visibility = Windows.Visibility.Hidden
+            DpSelection.Visibility = System.Windows.Visibility.Hidden
+            FavoritesSelection.Visibility = System.Windows.Visibility.Hidden
         End If
         openFavoritesSelection(FavoritesID)
     End Sub
@@ -459,7 +459,7 @@ Partial Public Class Main
     End Sub
 
     Public Sub MakeViewStateMultipleLink()
-        If ActiveSearch = ActiveSearchSelectction.MultipleLink And DpSelection.Visibility = Windows.Visibility.Visible And Refresh.Refresh_MultipleLink = False Then
+        If ActiveSearch = ActiveSearchSelectction.MultipleLink And DpSelection.Visibility = System.Windows.Visibility.Visible And Refresh.Refresh_MultipleLink = False Then
             Return
         End If
         If MultipleLinkSelection Is Nothing Then
@@ -469,8 +469,8 @@ Partial Public Class Main
             MultipleLinkSelection.Load()
             Refresh.Refresh_MultipleLink = False
         End If
-        DpSelection.Visibility = Windows.Visibility.Visible
-        MultipleLinkSelection.Visibility = Windows.Visibility.Visible
+        DpSelection.Visibility = System.Windows.Visibility.Visible
+        MultipleLinkSelection.Visibility = System.Windows.Visibility.Visible
 
         If ActiveSearch <> ActiveSearchSelectction.MultipleLink Then
             BrdNavigate.Child = MultipleLinkSelection
@@ -478,8 +478,8 @@ Partial Public Class Main
 
         ColSelection.Width = Me.MenuWidth
 
-        If DpSelection.Visibility = Windows.Visibility.Hidden Then
-            DpSelection.Visibility = Windows.Visibility.Visible
+        If DpSelection.Visibility = System.Windows.Visibility.Hidden Then
+            DpSelection.Visibility = System.Windows.Visibility.Visible
         End If
         MultipleLinkSelection.setFocusText()
         ActiveSearch = ActiveSearchSelectction.MultipleLink
@@ -488,8 +488,8 @@ Partial Public Class Main
     Public Sub MultipleLinkClose() Handles MultipleLinkSelection.ClickClose
 
         Me.MenuWidth = ColSelection.Width
-        DpSelection.Visibility = Windows.Visibility.Hidden
-        MultipleLinkSelection.Visibility = Windows.Visibility.Hidden
+        DpSelection.Visibility = System.Windows.Visibility.Hidden
+        MultipleLinkSelection.Visibility = System.Windows.Visibility.Hidden
         ColSelection.Width = New GridLength(0)
     End Sub
 
@@ -501,8 +501,8 @@ Partial Public Class Main
     Private Sub MultipleLinkSelect(ByVal MultipleLinkID As System.Guid) Handles MultipleLinkSelection.ClickItem
         If options.HidePanels Then
             ColSelection.Width = New GridLength(0)
-            DpSelection.Visibility = Windows.Visibility.Hidden
-            MultipleLinkSelection.Visibility = Windows.Visibility.Hidden
+            DpSelection.Visibility = System.Windows.Visibility.Hidden
+            MultipleLinkSelection.Visibility = System.Windows.Visibility.Hidden
         End If
         openMultipleLinkSelection(MultipleLinkID)
     End Sub
@@ -518,7 +518,7 @@ Partial Public Class Main
     End Sub
 
     Public Sub MakeViewStateRssFeed()
-        If ActiveSearch = ActiveSearchSelectction.RssFeed And DpSelection.Visibility = Windows.Visibility.Visible And Refresh.Refresh_RssFeed = False Then
+        If ActiveSearch = ActiveSearchSelectction.RssFeed And DpSelection.Visibility = System.Windows.Visibility.Visible And Refresh.Refresh_RssFeed = False Then
             Return
         End If
         If RssFeedSelection Is Nothing Then
@@ -528,8 +528,8 @@ Partial Public Class Main
             RssFeedSelection.Load()
             Refresh.Refresh_RssFeed = False
         End If
-        DpSelection.Visibility = Windows.Visibility.Visible
-        RssFeedSelection.Visibility = Windows.Visibility.Visible
+        DpSelection.Visibility = System.Windows.Visibility.Visible
+        RssFeedSelection.Visibility = System.Windows.Visibility.Visible
 
         If ActiveSearch <> ActiveSearchSelectction.RssFeed Then
             BrdNavigate.Child = RssFeedSelection
@@ -537,8 +537,8 @@ Partial Public Class Main
 
         ColSelection.Width = Me.MenuWidth
 
-        If DpSelection.Visibility = Windows.Visibility.Hidden Then
-            DpSelection.Visibility = Windows.Visibility.Visible
+        If DpSelection.Visibility = System.Windows.Visibility.Hidden Then
+            DpSelection.Visibility = System.Windows.Visibility.Visible
         End If
         RssFeedSelection.setFocusText()
         ActiveSearch = ActiveSearchSelectction.RssFeed
@@ -547,8 +547,8 @@ Partial Public Class Main
     Public Sub RssFeedClose() Handles RssFeedSelection.ClickClose
 
         Me.MenuWidth = ColSelection.Width
-        DpSelection.Visibility = Windows.Visibility.Hidden
-        RssFeedSelection.Visibility = Windows.Visibility.Hidden
+        DpSelection.Visibility = System.Windows.Visibility.Hidden
+        RssFeedSelection.Visibility = System.Windows.Visibility.Hidden
         ColSelection.Width = New GridLength(0)
     End Sub
 
@@ -560,8 +560,8 @@ Partial Public Class Main
     Private Sub RssFeedSelect(ByVal RssFeedID As System.Guid) Handles RssFeedSelection.ClickItem
         If options.HidePanels Then
             ColSelection.Width = New GridLength(0)
-            DpSelection.Visibility = Windows.Visibility.Hidden
-            RssFeedSelection.Visibility = Windows.Visibility.Hidden
+            DpSelection.Visibility = System.Windows.Visibility.Hidden
+            RssFeedSelection.Visibility = System.Windows.Visibility.Hidden
         End If
         openRssFeedSelection(RssFeedID)
     End Sub
@@ -577,7 +577,7 @@ Partial Public Class Main
     End Sub
 
     Public Sub MakeViewStateMap()
-        If ActiveSearch = ActiveSearchSelectction.Map And DpSelection.Visibility = Windows.Visibility.Visible And Refresh.Refresh_Map = False Then
+        If ActiveSearch = ActiveSearchSelectction.Map And DpSelection.Visibility = System.Windows.Visibility.Visible And Refresh.Refresh_Map = False Then
             Return
         End If
         If MapSelection Is Nothing Then
@@ -587,8 +587,8 @@ Partial Public Class Main
             MapSelection.Load()
             Refresh.Refresh_Map = False
         End If
-        DpSelection.Visibility = Windows.Visibility.Visible
-        MapSelection.Visibility = Windows.Visibility.Visible
+        DpSelection.Visibility = System.Windows.Visibility.Visible
+        MapSelection.Visibility = System.Windows.Visibility.Visible
 
         If ActiveSearch <> ActiveSearchSelectction.Map Then
             BrdNavigate.Child = MapSelection
@@ -596,8 +596,8 @@ Partial Public Class Main
 
         ColSelection.Width = Me.MenuWidth
 
-        If DpSelection.Visibility = Windows.Visibility.Hidden Then
-            DpSelection.Visibility = Windows.Visibility.Visible
+        If DpSelection.Visibility = System.Windows.Visibility.Hidden Then
+            DpSelection.Visibility = System.Windows.Visibility.Visible
         End If
         MapSelection.setFocusText()
         ActiveSearch = ActiveSearchSelectction.Map
@@ -606,8 +606,8 @@ Partial Public Class Main
     Public Sub MapClose() Handles MapSelection.ClickClose
 
         Me.MenuWidth = ColSelection.Width
-        DpSelection.Visibility = Windows.Visibility.Hidden
-        MapSelection.Visibility = Windows.Visibility.Hidden
+        DpSelection.Visibility = System.Windows.Visibility.Hidden
+        MapSelection.Visibility = System.Windows.Visibility.Hidden
         ColSelection.Width = New GridLength(0)
     End Sub
 
@@ -619,8 +619,8 @@ Partial Public Class Main
     Private Sub MapSelect(ByVal MapID As System.Guid) Handles MapSelection.ClickItem
         If options.HidePanels Then
             ColSelection.Width = New GridLength(0)
-            DpSelection.Visibility = Windows.Visibility.Hidden
-            MapSelection.Visibility = Windows.Visibility.Hidden
+            DpSelection.Visibility = System.Windows.Visibility.Hidden
+            MapSelection.Visibility = System.Windows.Visibility.Hidden
         End If
         openMapSelection(MapID)
     End Sub
@@ -636,7 +636,7 @@ Partial Public Class Main
     End Sub
 
     Public Sub MakeViewStateWindowsProgram()
-        If ActiveSearch = ActiveSearchSelectction.WindowsProgram And DpSelection.Visibility = Windows.Visibility.Visible And Refresh.Refresh_WindowsProgram = False Then
+        If ActiveSearch = ActiveSearchSelectction.WindowsProgram And DpSelection.Visibility = System.Windows.Visibility.Visible And Refresh.Refresh_WindowsProgram = False Then
             Return
         End If
         If WindowsProgramSelection Is Nothing Then
@@ -646,8 +646,8 @@ Partial Public Class Main
             WindowsProgramSelection.Load()
             Refresh.Refresh_WindowsProgram = False
         End If
-        DpSelection.Visibility = Windows.Visibility.Visible
-        WindowsProgramSelection.Visibility = Windows.Visibility.Visible
+        DpSelection.Visibility = System.Windows.Visibility.Visible
+        WindowsProgramSelection.Visibility = System.Windows.Visibility.Visible
 
         If ActiveSearch <> ActiveSearchSelectction.WindowsProgram Then
             BrdNavigate.Child = WindowsProgramSelection
@@ -655,8 +655,8 @@ Partial Public Class Main
 
         ColSelection.Width = Me.MenuWidth
 
-        If DpSelection.Visibility = Windows.Visibility.Hidden Then
-            DpSelection.Visibility = Windows.Visibility.Visible
+        If DpSelection.Visibility = System.Windows.Visibility.Hidden Then
+            DpSelection.Visibility = System.Windows.Visibility.Visible
         End If
         WindowsProgramSelection.setFocusText()
         ActiveSearch = ActiveSearchSelectction.WindowsProgram
@@ -665,8 +665,8 @@ Partial Public Class Main
     Public Sub WindowsProgramClose() Handles WindowsProgramSelection.ClickClose
 
         Me.MenuWidth = ColSelection.Width
-        DpSelection.Visibility = Windows.Visibility.Hidden
-        WindowsProgramSelection.Visibility = Windows.Visibility.Hidden
+        DpSelection.Visibility = System.Windows.Visibility.Hidden
+        WindowsProgramSelection.Visibility = System.Windows.Visibility.Hidden
         ColSelection.Width = New GridLength(0)
     End Sub
 
@@ -678,8 +678,8 @@ Partial Public Class Main
     Private Sub WindowsProgramSelect(ByVal WindowsProgramID As System.Guid) Handles WindowsProgramSelection.ClickItem
         If options.HidePanels Then
             ColSelection.Width = New GridLength(0)
-            DpSelection.Visibility = Windows.Visibility.Hidden
-            WindowsProgramSelection.Visibility = Windows.Visibility.Hidden
+            DpSelection.Visibility = System.Windows.Visibility.Hidden
+            WindowsProgramSelection.Visibility = System.Windows.Visibility.Hidden
         End If
         openWindowsProgramSelection(WindowsProgramID)
     End Sub
@@ -695,7 +695,7 @@ Partial Public Class Main
     End Sub
 
     Public Sub MakeViewStateMix()
-        If ActiveSearch = ActiveSearchSelectction.Mix And DpSelection.Visibility = Windows.Visibility.Visible And Refresh.Refresh_Mix = False Then
+        If ActiveSearch = ActiveSearchSelectction.Mix And DpSelection.Visibility = System.Windows.Visibility.Visible And Refresh.Refresh_Mix = False Then
             Return
         End If
         If MixSelection Is Nothing Then
@@ -705,8 +705,8 @@ Partial Public Class Main
             MixSelection.Load()
             Refresh.Refresh_Mix = False
         End If
-        DpSelection.Visibility = Windows.Visibility.Visible
-        MixSelection.Visibility = Windows.Visibility.Visible
+        DpSelection.Visibility = System.Windows.Visibility.Visible
+        MixSelection.Visibility = System.Windows.Visibility.Visible
 
         If ActiveSearch <> ActiveSearchSelectction.Mix Then
             BrdNavigate.Child = MixSelection
@@ -714,8 +714,8 @@ Partial Public Class Main
 
         ColSelection.Width = Me.MenuWidth
 
-        If DpSelection.Visibility = Windows.Visibility.Hidden Then
-            DpSelection.Visibility = Windows.Visibility.Visible
+        If DpSelection.Visibility = System.Windows.Visibility.Hidden Then
+            DpSelection.Visibility = System.Windows.Visibility.Visible
         End If
         MixSelection.setFocusText()
         ActiveSearch = ActiveSearchSelectction.Mix
@@ -724,16 +724,16 @@ Partial Public Class Main
     Public Sub MixClose() Handles MixSelection.ClickClose
 
         Me.MenuWidth = ColSelection.Width
-        DpSelection.Visibility = Windows.Visibility.Hidden
-        MixSelection.Visibility = Windows.Visibility.Hidden
+        DpSelection.Visibility = System.Windows.Visibility.Hidden
+        MixSelection.Visibility = System.Windows.Visibility.Hidden
         ColSelection.Width = New GridLength(0)
     End Sub
 
     Private Sub MixSelect(ByVal MixID As System.Guid) Handles MixSelection.ClickItem
         If options.HidePanels Then
             ColSelection.Width = New GridLength(0)
-            DpSelection.Visibility = Windows.Visibility.Hidden
-            MixSelection.Visibility = Windows.Visibility.Hidden
+            DpSelection.Visibility = System.Windows.Visibility.Hidden
+            MixSelection.Visibility = System.Windows.Visibility.Hidden
         End If
         openMixSelection(MixID)
     End Sub
@@ -754,7 +754,7 @@ Partial Public Class Main
     End Sub
 
     Public Sub MakeViewStatePageSpecial()
-        If ActiveSearch = ActiveSearchSelectction.PageSpecial And DpSelection.Visibility = Windows.Visibility.Visible And Refresh.Refresh_PageSpecial = False Then
+        If ActiveSearch = ActiveSearchSelectction.PageSpecial And DpSelection.Visibility = System.Windows.Visibility.Visible And Refresh.Refresh_PageSpecial = False Then
             Return
         End If
         If PageSpecialSelection Is Nothing Then
@@ -764,8 +764,8 @@ Partial Public Class Main
             PageSpecialSelection.Load()
             Refresh.Refresh_PageSpecial = False
         End If
-        DpSelection.Visibility = Windows.Visibility.Visible
-        PageSpecialSelection.Visibility = Windows.Visibility.Visible
+        DpSelection.Visibility = System.Windows.Visibility.Visible
+        PageSpecialSelection.Visibility = System.Windows.Visibility.Visible
 
         If ActiveSearch <> ActiveSearchSelectction.PageSpecial Then
             BrdNavigate.Child = PageSpecialSelection
@@ -773,8 +773,8 @@ Partial Public Class Main
 
         ColSelection.Width = Me.MenuWidth
 
-        If DpSelection.Visibility = Windows.Visibility.Hidden Then
-            DpSelection.Visibility = Windows.Visibility.Visible
+        If DpSelection.Visibility = System.Windows.Visibility.Hidden Then
+            DpSelection.Visibility = System.Windows.Visibility.Visible
         End If
         PageSpecialSelection.setFocusText()
         ActiveSearch = ActiveSearchSelectction.PageSpecial
@@ -783,8 +783,8 @@ Partial Public Class Main
     Public Sub PageSpecialClose() Handles PageSpecialSelection.ClickClose
 
         Me.MenuWidth = ColSelection.Width
-        DpSelection.Visibility = Windows.Visibility.Hidden
-        PageSpecialSelection.Visibility = Windows.Visibility.Hidden
+        DpSelection.Visibility = System.Windows.Visibility.Hidden
+        PageSpecialSelection.Visibility = System.Windows.Visibility.Hidden
         ColSelection.Width = New GridLength(0)
     End Sub
 
@@ -796,8 +796,8 @@ Partial Public Class Main
     Private Sub PageSpecialSelect(ByVal PageSpecialID As System.Guid) Handles PageSpecialSelection.ClickItem
         If options.HidePanels Then
             ColSelection.Width = New GridLength(0)
-            DpSelection.Visibility = Windows.Visibility.Hidden
-            PageSpecialSelection.Visibility = Windows.Visibility.Hidden
+            DpSelection.Visibility = System.Windows.Visibility.Hidden
+            PageSpecialSelection.Visibility = System.Windows.Visibility.Hidden
         End If
         openPageSpecialSelection(PageSpecialID)
     End Sub
@@ -1162,7 +1162,7 @@ Partial Public Class Main
     ''' ends up opposite to what the window shows.
     ''' </summary>
     Public Sub Full()
-        If Me.WindowStyle = Windows.WindowStyle.None Then
+        If Me.WindowStyle = System.Windows.WindowStyle.None Then
             options.FullScreen = False
         Else
             options.FullScreen = True
@@ -1442,7 +1442,7 @@ Partial Public Class Main
                     If u.uploadok Then
                         If clsMessageBox.MessageBoxYesNo("Do you want to see your cloud site with a link in the Albatross Browser and on the softwarehome.example website?", "Check site", Window.GetWindow(Me)) Then
                             AddToTabUrl(u.HyperlinkName, options.NameDatabase)
-                            AddToTabUrl(u.HyperlinkNameNorvoTia, "")
+                            AddToTabUrl(u.HyperlinkNameAPTools, "")
                         End If
                     End If
                 Case "FTP"
@@ -1453,7 +1453,7 @@ Partial Public Class Main
                     If u.uploadok Then
                         If clsMessageBox.MessageBoxYesNo("Do you want to see your cloud site with a link in the Albatross Browser and on the softwarehome.example website?", "Check site", Window.GetWindow(Me)) Then
                             AddToTabUrl(u.HyperlinkName, options.NameDatabase)
-                            AddToTabUrl(u.HyperlinkNameNorvoTia, "")
+                            AddToTabUrl(u.HyperlinkNameAPTools, "")
                         End If
                     End If
             End Select
@@ -1584,7 +1584,7 @@ Partial Public Class Main
     End Sub
 
     Public Sub Settings()
-        Dim screenSettings As New ScrScreenSettingsDetail
+        Dim screenSettings As New ScreenSettings
         screenSettings.ShowDialog()
     End Sub
 
@@ -1930,8 +1930,8 @@ Partial Public Class Main
     End Sub
 
     Public Sub Makevisible()
-        stpBox.Visibility = Windows.Visibility.Hidden
-        TblBasic.Visibility = Windows.Visibility.Visible
+        stpBox.Visibility = System.Windows.Visibility.Hidden
+        TblBasic.Visibility = System.Windows.Visibility.Visible
     End Sub
     ''' <summary>
     ''' Returns False when no new tab was added: the cloud opens in the default browser, its URL is
@@ -2315,11 +2315,11 @@ Partial Public Class Main
     ''' </summary>
     Public Sub IconVisibility()
         If options.HistoryKeep Then
-            ImgmnuHistory.Visibility = Windows.Visibility.Visible
-            StpmnuHistory.Visibility = Windows.Visibility.Visible
+            ImgmnuHistory.Visibility = System.Windows.Visibility.Visible
+            StpmnuHistory.Visibility = System.Windows.Visibility.Visible
         Else
-            ImgmnuHistory.Visibility = Windows.Visibility.Collapsed
-            StpmnuHistory.Visibility = Windows.Visibility.Collapsed
+            ImgmnuHistory.Visibility = System.Windows.Visibility.Collapsed
+            StpmnuHistory.Visibility = System.Windows.Visibility.Collapsed
         End If
 
         Dim VisibleGroups As Integer
@@ -2328,124 +2328,124 @@ Partial Public Class Main
         If options.HideEmptyGroups Then
             Dim c As New Crm.ClsContacts
             If c.HasItems = False Then
-                StpMnu_Contacts.Visibility = Windows.Visibility.Collapsed
-                ImgMnu_Contacts.Visibility = Windows.Visibility.Collapsed
+                StpMnu_Contacts.Visibility = System.Windows.Visibility.Collapsed
+                ImgMnu_Contacts.Visibility = System.Windows.Visibility.Collapsed
             Else
-                StpMnu_Contacts.Visibility = Windows.Visibility.Visible
-                ImgMnu_Contacts.Visibility = Windows.Visibility.Visible
+                StpMnu_Contacts.Visibility = System.Windows.Visibility.Visible
+                ImgMnu_Contacts.Visibility = System.Windows.Visibility.Visible
                 VisibleGroups = VisibleGroups + 1
             End If
 
 
             Dim s As New Crm.ClsSearchRobots
             If s.HasItems = False Then
-                StpMnuSearchPage.Visibility = Windows.Visibility.Collapsed
-                ImgMnuSearchPage.Visibility = Windows.Visibility.Collapsed
+                StpMnuSearchPage.Visibility = System.Windows.Visibility.Collapsed
+                ImgMnuSearchPage.Visibility = System.Windows.Visibility.Collapsed
             Else
-                StpMnuSearchPage.Visibility = Windows.Visibility.Visible
-                ImgMnuSearchPage.Visibility = Windows.Visibility.Visible
+                StpMnuSearchPage.Visibility = System.Windows.Visibility.Visible
+                ImgMnuSearchPage.Visibility = System.Windows.Visibility.Visible
                 VisibleGroups = VisibleGroups + 1
             End If
 
 
             Dim m As New Crm.ClsMultipleSearch
             If m.HasItems = False Then
-                StpMnuMultipleSearch.Visibility = Windows.Visibility.Collapsed
-                ImgMnuMultipleSearch.Visibility = Windows.Visibility.Collapsed
+                StpMnuMultipleSearch.Visibility = System.Windows.Visibility.Collapsed
+                ImgMnuMultipleSearch.Visibility = System.Windows.Visibility.Collapsed
             Else
-                StpMnuMultipleSearch.Visibility = Windows.Visibility.Visible
-                ImgMnuMultipleSearch.Visibility = Windows.Visibility.Visible
+                StpMnuMultipleSearch.Visibility = System.Windows.Visibility.Visible
+                ImgMnuMultipleSearch.Visibility = System.Windows.Visibility.Visible
                 VisibleGroups = VisibleGroups + 1
             End If
 
             Dim cl As New Crm.ClsClouds
             If cl.HasItems = False Then
-                StpMnuClouds.Visibility = Windows.Visibility.Collapsed
-                ImgMnuClouds.Visibility = Windows.Visibility.Collapsed
+                StpMnuClouds.Visibility = System.Windows.Visibility.Collapsed
+                ImgMnuClouds.Visibility = System.Windows.Visibility.Collapsed
             Else
-                StpMnuClouds.Visibility = Windows.Visibility.Visible
-                ImgMnuClouds.Visibility = Windows.Visibility.Visible
+                StpMnuClouds.Visibility = System.Windows.Visibility.Visible
+                ImgMnuClouds.Visibility = System.Windows.Visibility.Visible
                 VisibleGroups = VisibleGroups + 1
             End If
 
             Dim f As New Crm.ClsFavorites
             If f.HasItems = False Then
-                StpMnuFavorite.Visibility = Windows.Visibility.Collapsed
-                ImgMnuFavorite.Visibility = Windows.Visibility.Collapsed
+                StpMnuFavorite.Visibility = System.Windows.Visibility.Collapsed
+                ImgMnuFavorite.Visibility = System.Windows.Visibility.Collapsed
             Else
-                StpMnuFavorite.Visibility = Windows.Visibility.Visible
-                ImgMnuFavorite.Visibility = Windows.Visibility.Visible
+                StpMnuFavorite.Visibility = System.Windows.Visibility.Visible
+                ImgMnuFavorite.Visibility = System.Windows.Visibility.Visible
                 VisibleGroups = VisibleGroups + 1
             End If
 
             Dim ml As New Crm.ClsMultipleLink
             If ml.HasItems = False Then
-                StpMnuFavoriteGroup.Visibility = Windows.Visibility.Collapsed
-                ImgMnuFavoriteGroup.Visibility = Windows.Visibility.Collapsed
+                StpMnuFavoriteGroup.Visibility = System.Windows.Visibility.Collapsed
+                ImgMnuFavoriteGroup.Visibility = System.Windows.Visibility.Collapsed
             Else
-                StpMnuFavoriteGroup.Visibility = Windows.Visibility.Visible
-                ImgMnuFavoriteGroup.Visibility = Windows.Visibility.Visible
+                StpMnuFavoriteGroup.Visibility = System.Windows.Visibility.Visible
+                ImgMnuFavoriteGroup.Visibility = System.Windows.Visibility.Visible
                 VisibleGroups = VisibleGroups + 1
             End If
 
             Dim r As New Crm.ClsRssFeed
             If r.HasItems = False Then
-                StpMnu_NewsPages.Visibility = Windows.Visibility.Collapsed
-                ImgMnu_NewsPages.Visibility = Windows.Visibility.Collapsed
+                StpMnu_NewsPages.Visibility = System.Windows.Visibility.Collapsed
+                ImgMnu_NewsPages.Visibility = System.Windows.Visibility.Collapsed
             Else
-                StpMnu_NewsPages.Visibility = Windows.Visibility.Visible
-                ImgMnu_NewsPages.Visibility = Windows.Visibility.Visible
+                StpMnu_NewsPages.Visibility = System.Windows.Visibility.Visible
+                ImgMnu_NewsPages.Visibility = System.Windows.Visibility.Visible
                 VisibleGroups = VisibleGroups + 1
             End If
 
             Dim mp As New Crm.ClsMap
             If mp.HasItems = False Then
-                StpMnuMap.Visibility = Windows.Visibility.Collapsed
-                ImgMnuMap.Visibility = Windows.Visibility.Collapsed
+                StpMnuMap.Visibility = System.Windows.Visibility.Collapsed
+                ImgMnuMap.Visibility = System.Windows.Visibility.Collapsed
             Else
-                StpMnuMap.Visibility = Windows.Visibility.Visible
-                ImgMnuMap.Visibility = Windows.Visibility.Visible
+                StpMnuMap.Visibility = System.Windows.Visibility.Visible
+                ImgMnuMap.Visibility = System.Windows.Visibility.Visible
                 VisibleGroups = VisibleGroups + 1
             End If
 
             Dim w As New Crm.ClsWindowsProgram
             If w.HasItems = False Then
-                StpmnuProgram.Visibility = Windows.Visibility.Collapsed
-                ImgmnuProgram.Visibility = Windows.Visibility.Collapsed
+                StpmnuProgram.Visibility = System.Windows.Visibility.Collapsed
+                ImgmnuProgram.Visibility = System.Windows.Visibility.Collapsed
             Else
-                StpmnuProgram.Visibility = Windows.Visibility.Visible
-                ImgmnuProgram.Visibility = Windows.Visibility.Visible
+                StpmnuProgram.Visibility = System.Windows.Visibility.Visible
+                ImgmnuProgram.Visibility = System.Windows.Visibility.Visible
                 VisibleGroups = VisibleGroups + 1
             End If
 
             ' "All" only appears when more than one category has items; with favourites alone, it
             ' is hidden.
             If VisibleGroups > 1 Then
-                StpmnuMix.Visibility = Windows.Visibility.Visible
-                ImgmnuMix.Visibility = Windows.Visibility.Visible
+                StpmnuMix.Visibility = System.Windows.Visibility.Visible
+                ImgmnuMix.Visibility = System.Windows.Visibility.Visible
             Else
-                StpmnuMix.Visibility = Windows.Visibility.Collapsed
-                ImgmnuMix.Visibility = Windows.Visibility.Collapsed
+                StpmnuMix.Visibility = System.Windows.Visibility.Collapsed
+                ImgmnuMix.Visibility = System.Windows.Visibility.Collapsed
             End If
         Else
-            StpMnuSearchPage.Visibility = Windows.Visibility.Visible
-            ImgMnuSearchPage.Visibility = Windows.Visibility.Visible
-            StpMnuMultipleSearch.Visibility = Windows.Visibility.Visible
-            ImgMnuMultipleSearch.Visibility = Windows.Visibility.Visible
-            StpMnuClouds.Visibility = Windows.Visibility.Visible
-            ImgMnuClouds.Visibility = Windows.Visibility.Visible
-            StpMnuFavorite.Visibility = Windows.Visibility.Visible
-            ImgMnuFavorite.Visibility = Windows.Visibility.Visible
-            StpMnuFavoriteGroup.Visibility = Windows.Visibility.Visible
-            ImgMnuFavoriteGroup.Visibility = Windows.Visibility.Visible
-            StpMnu_NewsPages.Visibility = Windows.Visibility.Visible
-            ImgMnu_NewsPages.Visibility = Windows.Visibility.Visible
-            StpMnuMap.Visibility = Windows.Visibility.Visible
-            ImgMnuMap.Visibility = Windows.Visibility.Visible
-            StpmnuProgram.Visibility = Windows.Visibility.Visible
-            ImgmnuProgram.Visibility = Windows.Visibility.Visible
-            ImgmnuMix.Visibility = Windows.Visibility.Visible
-            StpmnuMix.Visibility = Windows.Visibility.Visible
+            StpMnuSearchPage.Visibility = System.Windows.Visibility.Visible
+            ImgMnuSearchPage.Visibility = System.Windows.Visibility.Visible
+            StpMnuMultipleSearch.Visibility = System.Windows.Visibility.Visible
+            ImgMnuMultipleSearch.Visibility = System.Windows.Visibility.Visible
+            StpMnuClouds.Visibility = System.Windows.Visibility.Visible
+            ImgMnuClouds.Visibility = System.Windows.Visibility.Visible
+            StpMnuFavorite.Visibility = System.Windows.Visibility.Visible
+            ImgMnuFavorite.Visibility = System.Windows.Visibility.Visible
+            StpMnuFavoriteGroup.Visibility = System.Windows.Visibility.Visible
+            ImgMnuFavoriteGroup.Visibility = System.Windows.Visibility.Visible
+            StpMnu_NewsPages.Visibility = System.Windows.Visibility.Visible
+            ImgMnu_NewsPages.Visibility = System.Windows.Visibility.Visible
+            StpMnuMap.Visibility = System.Windows.Visibility.Visible
+            ImgMnuMap.Visibility = System.Windows.Visibility.Visible
+            StpmnuProgram.Visibility = System.Windows.Visibility.Visible
+            ImgmnuProgram.Visibility = System.Windows.Visibility.Visible
+            ImgmnuMix.Visibility = System.Windows.Visibility.Visible
+            StpmnuMix.Visibility = System.Windows.Visibility.Visible
         End If
     End Sub
 

@@ -16,15 +16,15 @@ Partial Public Class upload
         End Get
         Set(value As UploadType)
             Select Case value
-                Case upload.UploadType.AllContacts
+                Case Clouds.UploadType.AllContacts
                     txtTypeUpload.Text = "Upload all contacts"
                     Dim uriSource As New Uri("./Resources/usergroup.png", UriKind.Relative)
                     imgTypeUpload.Source = New BitmapImage(uriSource)
-                Case upload.UploadType.ContactPerson
+                Case Clouds.UploadType.ContactPerson
                     Dim uriSource As New Uri("./Resources/user.png", UriKind.Relative)
                     txtTypeUpload.Text = "Upload contact"
                     imgTypeUpload.Source = New BitmapImage(uriSource)
-                Case upload.UploadType.favorites
+                Case Clouds.UploadType.favorites
                     Dim uriSource As New Uri("./Resources/link.png", UriKind.Relative)
                     txtTypeUpload.Text = "The links in your favorite folder are uploaded to the albatross website"
                     imgTypeUpload.Source = New BitmapImage(uriSource)
@@ -33,7 +33,7 @@ Partial Public Class upload
             _UploadType = value
         End Set
     End Property
-    Private _UploadType As UploadType = upload.UploadType.favorites
+    Private _UploadType As UploadType = Clouds.UploadType.favorites
 
     Public Ftp As New ftpcom(Me)
 
@@ -94,7 +94,7 @@ Partial Public Class upload
             ' Rebuilt from the current code and name on every read, so a value given to the setter
             ' lasts only until the next read. Code and name are joined with no separator: code
             ' "123" and name "Club" give .../CloudWeb/ + prefix + "123Club.xml".
-            _HyperlinkName = Ftp.aptoolsurl + "/CloudWeb/" + Words.PrefixWebCloud + TxtCode.Text + TxtCodeText.Text + ".xml"
+            _HyperlinkName = Ftp.norvotiaurl + "/CloudWeb/" + Words.PrefixWebCloud + TxtCode.Text + TxtCodeText.Text + ".xml"
             Return _HyperlinkName
         End Get
         Set(value As String)
@@ -107,7 +107,7 @@ Partial Public Class upload
         Get
             ' Same rule as HyperlinkName: code and name are joined, so code "123" and name "Club"
             ' give "/?CODE=123Club".
-            _HyperlinkNameAPTools = Ftp.aptoolsurl + "/?CODE=" + TxtCode.Text + TxtCodeText.Text
+            _HyperlinkNameAPTools = Ftp.norvotiaurl + "/?CODE=" + TxtCode.Text + TxtCodeText.Text
             Return _HyperlinkNameAPTools
         End Get
         Set(value As String)
@@ -187,7 +187,7 @@ Partial Public Class upload
 
                 ' Only favourites uploads store the code and name in options; contact uploads
                 ' leave them unchanged.
-                If Uploadtype = upload.UploadType.favorites Then
+                If Uploadtype = Clouds.UploadType.favorites Then
                     options.Code = TxtCode.Text
                     options.CodeText = TxtCodeText.Text
                 End If
@@ -249,7 +249,7 @@ Partial Public Class upload
 
     Public Sub generalsettingsSave()
         ' Contact uploads never change the layout, title or start-page settings.
-        If Uploadtype = upload.UploadType.ContactPerson Then Exit Sub
+        If Uploadtype = Clouds.UploadType.ContactPerson Then Exit Sub
         options.NameDatabase = TxtItle.Text
         options.ViewWebCloud = CmbLayout.SelectedIndex
         options.StartPage = TxtStartUpPage.Text
