@@ -34,8 +34,8 @@ Public Class RsFeed
             image_title = Text(Channel.Element("image"), "title")
             rating = Text(Channel, "rating")
             textInput = Text(Channel.Element("textInput"), "link")
-            skipHours = String.Join(",", Channel.Element("skipHours")?.Elements("hour").Select(Function(h) h.Value))
-            skipDays = String.Join(",", Channel.Element("skipDays")?.Elements("day").Select(Function(d) d.Value))
+            skipHours = String.Join(",", Channel.Elements("skipHours").Elements("hour").Select(Function(h) h.Value))
+            skipDays = String.Join(",", Channel.Elements("skipDays").Elements("day").Select(Function(d) d.Value))
             For Each Item In Channel.Elements("item")
                 Dim FeedItem As New RsFeedItem
                 FeedItem.title = Text(Item, "title")

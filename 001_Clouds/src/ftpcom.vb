@@ -56,6 +56,7 @@ Public Class ftpcom
             strDir = CommonFunctions.plusbar(strDir)
 
             Dim strFile As String = "Albatross Clouds\"
+            IO.Directory.CreateDirectory(strDir + strFile)
             Return strDir + strFile
 
 
