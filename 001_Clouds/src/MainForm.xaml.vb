@@ -82,6 +82,31 @@ Partial Public Class Main
 
     End Sub
 
+    Public Sub New()
+        InitializeComponent()
+        ColTabItems = New TabItemsCol
+        ColTabItems.BasicTabControl = TblBasic
+        Tmr = New DispatcherTimer With {.Interval = TimeSpan.FromSeconds(1)}
+        AddHandler Tmr.Tick, AddressOf Tmr_Elapsed
+        urlHelp = "http://www.softwarehome.example/?GO=HELP"
+    End Sub
+
+    ''' <summary>
+    ''' Opens the database named on the command line (Application_Startup), else the one opened last,
+    ''' else a new one copied from new.alb into the user's documents, with its settings and user
+    ''' (setDatabase); then the width of the side panels and the timer that opens waiting tabs. It
+    ''' runs once the window is shown, as the logon windows it may open need it as their owner.
+    ''' </summary>
+    Private Sub Start()
+        If Not File.Exists(options.Database) Then
+            Dim NewDatabase As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments), "Clouds.alb")
+            If Not File.Exists(NewDatabase) Then FileCopy(GetMapExecutable() & "new.alb", NewDatabase)
+            options.Database = NewDatabase
+        End If
+        setDatabase(True)
+        MenuWidth = New GridLength(options.PanelWidth)
+        OpenTimerIfNeeded()
+    End Sub
 
     Private Sub TblBasic_SelectionChanged(ByVal sender As Object, ByVal e As System.Windows.Controls.SelectionChangedEventArgs) Handles TblBasic.SelectionChanged
         setPriority(TblBasic.SelectedIndex)
@@ -815,7 +840,7 @@ Partial Public Class Main
     ''' <summary>
     ''' Modifiers must equal Control exactly, so Ctrl+Shift or Ctrl+Alt combinations are ignored.
     ''' </summary>
-    Private Sub Main_PreviewKeyDown(ByVal sender As Object, ByVal e As System.Windows.Input.KeyEventArgs)
+    Private Sub Main_PreviewKeyDown(ByVal sender As Object, ByVal e As System.Windows.Input.KeyEventArgs) Handles Me.PreviewKeyDown
         If e.KeyboardDevice.Modifiers = ModifierKeys.Control Then
             If e.Key = Input.Key.F2 Then
                 OpenDefaultSearch()
@@ -886,7 +911,7 @@ Partial Public Class Main
     ''' Closing is cancelled when a tab refuses to close. Otherwise End stops the process, so
     ''' nothing after the Closing event runs.
     ''' </summary>
-    Private Sub Main_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs)
+    Private Sub Main_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles Me.Closing
         If closeApplication() = False Then
             e.Cancel = True
         Else
@@ -2449,7 +2474,8 @@ Partial Public Class Main
         End If
     End Sub
 
-    Private Sub Main_Loaded(ByVal sender As Object, ByVal e As System.Windows.RoutedEventArgs)
+    Private Sub Main_Loaded(ByVal sender As Object, ByVal e As System.Windows.RoutedEventArgs) Handles Me.Loaded
+        Start()
         OpenDefaultSearch()
     End Sub
 
