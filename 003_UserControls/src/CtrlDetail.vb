@@ -1,5 +1,3 @@
-Imports System.Reflection
-Imports System.Windows.Data
 Imports NorviTia
 
 ''' <summary>
