@@ -77,14 +77,17 @@ Namespace Global
             End Set
         End Property
 
+        Private Shared IconFolder As String
+
         ''' <summary>
-        ''' The folder of the saved site icons, ending in a separator.
+        ''' The folder of the saved site icons, ending in a separator; made on the first read.
         ''' </summary>
         Public Shared ReadOnly Property Mapicons() As String
             Get
-                Dim Folder As String = Path.Combine(UserFolder, "Icons")
-                Directory.CreateDirectory(Folder)
-                Return Folder & Path.DirectorySeparatorChar
+                If IconFolder Is Nothing Then
+                    IconFolder = Directory.CreateDirectory(Path.Combine(UserFolder, "Icons")).FullName & Path.DirectorySeparatorChar
+                End If
+                Return IconFolder
             End Get
         End Property
 
