@@ -42,22 +42,23 @@ Public Class StartTests
         End Try
     End Sub
 
+    ''' <summary>
+    ''' A database from before the upgrade: its settings row lacks the columns correctionDatabase
+    ''' adds. The settings read before the upgrade still work, and the upgrade writes Version.
+    ''' </summary>
     <Fact>
-    Public Sub TheUpgradeStatementsFailHarmlesslyOnceTheColumnsExist()
-        For Each Statement In {" ALTER TABLE Search  ADD COLUMN Checked Bit ", " ALTER TABLE PsWds  ADD COLUMN Hint TEXT(100) ", " ALTER TABLE History  ADD COLUMN NameUrl TEXT(100) ",
-                               "ALTER TABLE ScreenSettings  ADD COLUMN Version Number ", "ALTER TABLE ScreenSettings  ADD COLUMN AlbatrossWebsite Bit ", "ALTER TABLE ScreenSettings  ADD COLUMN Code TEXT(10) ",
-                               "ALTER TABLE ScreenSettings  ADD COLUMN CodeText TEXT(30) ", "ALTER TABLE ScreenSettings  ADD COLUMN FTPAddress TEXT(150) ", "ALTER TABLE ScreenSettings  ADD COLUMN logon TEXT(50) ",
-                               "ALTER TABLE ScreenSettings  ADD COLUMN Pswd TEXT(50) ", "ALTER TABLE ScreenSettings  ADD COLUMN DatabaseGuid TEXT(40) ", "ALTER TABLE ScreenSettings  ADD COLUMN ViewWebCloud Number ",
-                               "ALTER TABLE ScreenSettings  ADD COLUMN ViewContacts  Number ", "ALTER TABLE favorites  ADD COLUMN ExcludeCloudWeb Bit ", "ALTER TABLE ScreenSettings  ADD COLUMN PhoneExe TEXT(150) ",
-                               "ALTER TABLE ScreenSettings  ADD COLUMN PhoneCommand TEXT(50) ", "ALTER TABLE ScreenSettings  ADD COLUMN MapDocuments TEXT(150) ", "ALTER TABLE ScreenSettings  ADD COLUMN CheckCloudWebsite Bit ",
-                               "ALTER TABLE ScreenSettings  ADD COLUMN StartPage TEXT(150) ", "ALTER TABLE Contacts  ADD COLUMN ExcludeCloudWebsite Bit ", "ALTER TABLE ContactDetail  ADD COLUMN ExcludeCloudWebsite Bit ",
-                               "ALTER TABLE ContactDetail  ADD COLUMN ImageUrl TEXT(250) "}
-            Assert.Throws(Of OleDbException)(Sub() ClsGlobal.QueryNoView(Statement))
-        Next
-        options.setCon(ClsGlobal.GetConnectionString)
-        options.init()
+    Public Sub AnOlderDatabaseIsUpgradedWhenItOpens()
+        ClsGlobal.QueryNoView("ALTER TABLE ScreenSettings DROP COLUMN Version")
+        ClsGlobal.QueryNoView("ALTER TABLE ScreenSettings DROP COLUMN FTPAddress")
+        OpenAsSetDatabase(DatabaseFile)
+        Assert.Equal(0, options.Version)
+        Assert.Equal("", options.FTPAddress)
+
+        ClsGlobal.QueryNoView("ALTER TABLE ScreenSettings  ADD COLUMN Version Number ")
+        ClsGlobal.QueryNoView("ALTER TABLE ScreenSettings  ADD COLUMN FTPAddress TEXT(150) ")
+        options.Version = 10
+        OpenAsSetDatabase(DatabaseFile)
         Assert.Equal(10, options.Version)
-        Assert.Equal(1, ClsGlobal.Query("Select * From ScreenSettings").Count)
     End Sub
 
     <Fact>

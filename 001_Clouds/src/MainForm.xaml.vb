@@ -1034,6 +1034,8 @@ Partial Public Class Main
         If ug.Fetch(u.UserGroupID) Then
             user.Administrator = ug.Administrator
             If user.Administrator = False Then
+                user.ForBiddenWebsites.Clear()
+                user.ForBiddenWords.Clear()
                 user.ForbiddenIsAllowed = ug.ForbiddenIsAllowed
                 user.EveryThingExceptThis = ug.EveryThingExceptThis
                 user.CanAddFavorites = ug.UserCanAddPrivateLinks

@@ -30,8 +30,11 @@ Namespace Global
             If Ds.Tables(0).Rows.Count > 0 Then Row = Ds.Tables(0).Rows(0)
         End Sub
 
+        ''' <summary>
+        ''' A column the row lacks (a database the upgrade hasn't reached yet) reads as not set.
+        ''' </summary>
         Private Shared Function Value(ByVal Column As String) As Object
-            If Row Is Nothing OrElse IsDBNull(Row(Column)) Then Return Nothing
+            If Row Is Nothing OrElse Not Row.Table.Columns.Contains(Column) OrElse IsDBNull(Row(Column)) Then Return Nothing
             Return Row(Column)
         End Function
 
@@ -51,7 +54,7 @@ Namespace Global
         ''' Writes one column of the settings row.
         ''' </summary>
         Private Shared Sub Save(ByVal Column As String, ByVal Type As OleDbType, ByVal NewValue As Object)
-            If Row IsNot Nothing Then Row(Column) = NewValue
+            If Row IsNot Nothing AndAlso Row.Table.Columns.Contains(Column) Then Row(Column) = NewValue
             Dim Connection As New OleDbConnection(ConnectionString)
             Connection.Open()
             Try
