@@ -96,8 +96,10 @@ Public Class CrmTests
         c.Name = "Ann"
         c.ViewWebCloud = 1
         Assert.True(c.AddNew(), c.ErrorMessage)
+        ' A link added in the edit tab (MasterDetail_Contacts) gets the chosen contact's ID.
         Dim d As New ClsContactDetail
-        d.ContactID = c.ContactID
+        d.Clear()
+        UserControls.Correction(d, New Hashtable From {{"ContactID", c.ContactID}, {"GroupID", New ClsGroups().GetDefaultID}})
         d.Name = "Mail"
         d.DetailUrl = "ann@example.com"
         d.DetailType = 1

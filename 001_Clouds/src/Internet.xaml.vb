@@ -747,7 +747,7 @@ Public Class CtrlInternet
                     ' Capitalises the first letter of the bare domain, so "abc" becomes "Abc".
                     defaultvalues("Name") = Left(objUrl.DomainNameNaked, 1).ToUpper & Mid(objUrl.DomainNameNaked, 2)
                     defaultvalues("Startpage") = txtUrl.Text
-                    defaultvalues("GroupID") = GroupID
+                    defaultvalues("GroupId") = GroupID
                     cd.DefaulValues = defaultvalues
                     cd.HideSaveAndNew = True
                     cd.StatusAddNew()

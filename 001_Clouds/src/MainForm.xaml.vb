@@ -2043,7 +2043,7 @@ Partial Public Class Main
                 Return False
             End If
         Else
-            Refresh.Refresh_Contacts = False
+            Refresh.Refresh_ContactDetail = False
         End If
         Dim c As New Crm.ClsContacts
         If c.Fetch(ContactID) Then

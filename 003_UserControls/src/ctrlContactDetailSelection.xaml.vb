@@ -14,6 +14,10 @@ Public Class CtrlContactDetailSelection
     Private dvw As DataView
 
     Public ExtraFilter As String = ""
+    ''' <summary>
+    ''' Handed to the form of a new link or address, keyed by ClsContactDetail's property names.
+    ''' </summary>
+    Public DefaulValues As New Hashtable
 
     Public Enum viewLayout As Integer
         Alfabet = 0
@@ -184,7 +188,7 @@ Public Class CtrlContactDetailSelection
 
 
     Public Sub AddNewITem()
-        Dim frm As New ScrContactDetailDetail()
+        Dim frm As New ScrContactDetailDetail With {.DefaulValues = DefaulValues.Clone}
         Dim Gru As New ClsGroups
         frm.DefaulValues.Add("GroupID", Gru.GetDefaultID)
         ' The dialog receives the shared record object, not a copy made here.
