@@ -27,6 +27,13 @@ Public Class CrmTests
         Assert.Equal(id, list(0)("GroupID"))
         Assert.Equal(True, list(0)("DefaultValue"))
         Assert.Equal(id, g.GetDefaultID())
+        ' Another category marked default, saved as its form saves it: it is the only default.
+        Dim sport As New ClsGroups With {.GroupName = "Sport", .DefaultValue = True}
+        Assert.True(sport.PutDefaultOff(), sport.ErrorMessage)
+        Assert.True(sport.AddNew(), sport.ErrorMessage)
+        Assert.Equal(sport.GroupID, g.GetDefaultID())
+        Assert.Equal(1, g.GetListGroups("DefaultValue = True").Count)
+        Assert.True(sport.Delete())
 
         Assert.True(other.Delete())
         Assert.False(g.Fetch(id))

@@ -48,6 +48,12 @@ Public MustInherit Class CtrlDetail
     Protected Overridable Sub PutLists()
     End Sub
 
+    ''' <summary>
+    ''' Runs when the form is in the record, before the record is stored.
+    ''' </summary>
+    Protected Overridable Sub BeforeSave()
+    End Sub
+
     Protected Overrides Sub OnInitialized(ByVal e As EventArgs)
         MyBase.OnInitialized(e)
         AddHandler CType(FindName("BtnOK"), StButton).Click, AddressOf BtnOk_Click
@@ -123,6 +129,7 @@ Public MustInherit Class CtrlDetail
     Public Function save() As Boolean
         If Not CheckInput() Then Return False
         TakeInformationFromTheScreen()
+        BeforeSave()
         If IsNew Then
             If Not Record.AddNew() Then
                 MsgBox(Record.ErrorMessage, MsgBoxStyle.OkOnly, "Add new Error")

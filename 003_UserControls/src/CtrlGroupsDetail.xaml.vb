@@ -14,4 +14,11 @@ Public Class CtrlGroupsDetail
             Return Groups
         End Get
     End Property
+
+    ''' <summary>
+    ''' The category marked default is the only default one.
+    ''' </summary>
+    Protected Overrides Sub BeforeSave()
+        If Groups.DefaultValue Then Groups.PutDefaultOff()
+    End Sub
 End Class

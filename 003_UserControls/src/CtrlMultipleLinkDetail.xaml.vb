@@ -14,4 +14,11 @@ Public Class CtrlMultipleLinkDetail
             Return MultipleLink
         End Get
     End Property
+
+    ''' <summary>
+    ''' The favorite group marked default is the only default one.
+    ''' </summary>
+    Protected Overrides Sub BeforeSave()
+        If MultipleLink.DefaultValue Then MultipleLink.PutDefaultOff()
+    End Sub
 End Class

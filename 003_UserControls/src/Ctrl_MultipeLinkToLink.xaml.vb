@@ -409,7 +409,7 @@ vbTab & vbTab & vbTab
     ''' Deletes the entry for the given row without asking for confirmation. The referenced item
     ''' itself is not deleted here.
     ''' </summary>
-    Sub DeleteDetail(ByVal rv As System.Data.DataRowView)
+    Sub DeleteDetail(ByVal rv As System.Data.DataRowView) Handles DataGridMultipleLink_To_Link.Click_Delete
         Dim x As New Crm.ClsMultipleLink_To_Link
         x.Fetch(rv.Item("MultipleToLinkID"))
         x.Delete()
@@ -421,7 +421,7 @@ vbTab & vbTab & vbTab
     ''' the referenced favorite, feed and so on, not the link entry itself. TypeLinkIDs outside 1 to
     ''' 6 fall through and do nothing.
     ''' </summary>
-    Sub UpdateDetal(ByVal rv As System.Data.DataRowView)
+    Sub UpdateDetal(ByVal rv As System.Data.DataRowView) Handles DataGridMultipleLink_To_Link.Click_Update
 
         Dim row As Integer
         ' The row is captured before the dialog because resetView moves the selection to the first
@@ -527,7 +527,7 @@ vbTab & vbTab & vbTab
     ''' (TypeLinkId 4), index 4 creates a MultipleSearch (TypeLinkId 6) and index 5 creates a Cloud
     ''' (TypeLinkId 5).
     ''' </summary>
-    Sub AddnewDetail()
+    Sub AddnewDetail() Handles DataGridMultipleLink_To_Link.Click_AddNew
 
         Dim options As New NorviTia.options
 
