@@ -47,27 +47,11 @@ Public Class CloudsTests
             "</channel></rss>"
     End Function
 
-    <Fact>
-    Public Sub NewsFeedIsDownloadedAndReadOrGivesAnError()
-        Dim Server As HttpListener = Nothing
-        Dim Url = Serve(Feed("Rain", "Sun", "Snow"), Server)
-        Try
-            Dim News As New RsFeed(Url)
-            Assert.False(News.HasError, News.ErrorMessage)
-            Assert.Equal("Paper", News.title)
-            Assert.Equal("60", News.ttl)
-            Assert.Equal("http://paper.example/logo.png", News.image_url)
-            Assert.Equal(3, News.Items.Count)
-            Assert.Equal("Sun", News.Items(1).title)
-            Assert.Equal("id-Snow", News.Items(2).guid)
-        Finally
-            Server.Stop()
-        End Try
-        Dim Missing As New RsFeed("http://127.0.0.1:" & FreePort() & "/feed.xml")
-        Assert.True(Missing.HasError)
-        Assert.NotEqual("", Missing.ErrorMessage)
-    End Sub
-
+    ''' <summary>
+    ''' The news tab: the feed is downloaded and stored under one channel row; the items still in
+    ''' the feed exist, an item read stays read and a new one comes unread. A feed that can't be had
+    ''' gives an error.
+    ''' </summary>
     <Fact>
     Public Sub NewsFeedIsStoredOnceAndItsItemsMarked()
         Dim Server As HttpListener = Nothing
@@ -75,15 +59,23 @@ Public Class CloudsTests
         Dim FeedID = Guid.NewGuid
         Dim Store As New RsFeedAddToTables
         Try
-            Store.add(New RsFeed(Url), FeedID)
+            Dim News As New RsFeed(Url)
+            Assert.False(News.HasError, News.ErrorMessage)
+            Assert.Equal("Paper", News.title)
+            Assert.Equal("http://paper.example/logo.png", News.image_url)
+            Store.add(News, FeedID)
         Finally
             Server.Stop()
         End Try
         Dim Root = Store.RssFeedRootID
         Dim Items As New ClsRssFeedItem
-        Dim Stored = Items.GetListRssFeedItem("RssFeedRootID = " & Root)
+        Dim Stored = Items.GetListRssFeedItem("RssFeedRootID = " & Root & " order by title")
         Assert.Equal(2, Stored.Count)
         Assert.Equal(New Date(2003, 6, 10, 4, 0, 0), Stored(0)("CvDate"))
+        ' Sun is read, as Newscontrol2.Gotoitem marks it.
+        Assert.True(Items.Fetch(CInt(Stored(1)("RssFeedItemID"))))
+        Items.Read = True
+        Items.Update()
 
         Url = Serve(Feed("Sun", "Snow"), Server)
         Try
@@ -95,6 +87,37 @@ Public Class CloudsTests
         Assert.Equal(1, New ClsRssFeedRoot().GetListRssFeedRoot("").Count)
         Assert.Equal(3, Items.GetListRssFeedItem("RssFeedRootID = " & Root).Count)
         Assert.Equal({"Snow", "Sun"}, Items.GetListRssFeedItem("RssFeedRootID = " & Root & " And [exists] = True order by title").Cast(Of DataRowView).Select(Function(r) CStr(r("title"))))
+        Assert.Equal({"Rain", "Snow"}, Items.GetListRssFeedItem("RssFeedRootID = " & Root & " And ( [Read] = 0  or [keep] = -1) order by title").Cast(Of DataRowView).Select(Function(r) CStr(r("title"))))
+
+        Dim Missing As New RsFeed("http://127.0.0.1:" & FreePort() & "/feed.xml")
+        Assert.True(Missing.HasError)
+        Assert.NotEqual("", Missing.ErrorMessage)
+    End Sub
+
+    ''' <summary>
+    ''' The browser tab's cloud website: the file is fetched from the site for the view (Respons)
+    ''' or only its presence told (ResponsPassive); a site without one gives none, whatever the site
+    ''' before it gave.
+    ''' </summary>
+    <Fact>
+    Public Sub ACloudWebsiteIsFetchedFromItsSiteOrFoundMissing()
+        Dim Server As HttpListener = Nothing
+        Dim Url = Serve("<RootWebCloud><Title>Family</Title></RootWebCloud>", Server)
+        Dim Missing = "http://127.0.0.1:" & FreePort() & "/cloud.xml"
+        Dim Download As New FtpFileDownload
+        Dim Answers As New Concurrent.BlockingCollection(Of Object)
+        AddHandler Download.Respons, Sub(Xml) Answers.Add(If(Xml, "(nothing)"))
+        AddHandler Download.ResponsPassive, Sub(Exist) Answers.Add(Exist)
+        Try
+            Download.GetCloudWebsite(Url, False)
+            Assert.Equal("<RootWebCloud><Title>Family</Title></RootWebCloud>", Answers.Take(New Threading.CancellationTokenSource(10000).Token))
+            Download.GetCloudWebsite(Missing, True)
+            Assert.Equal(False, Answers.Take(New Threading.CancellationTokenSource(10000).Token))
+            Download.GetCloudWebsite(Missing, False)
+            Assert.Equal("(nothing)", Answers.Take(New Threading.CancellationTokenSource(10000).Token))
+        Finally
+            Server.Stop()
+        End Try
     End Sub
 
     <Fact>

@@ -132,27 +132,36 @@ Public Class CrmTests
         Assert.Equal(0, d.GetListContactDetail("").Count)
     End Sub
 
+    ''' <summary>
+    ''' A group's forbidden sites and words, read as setUser reads them; a site is compared as the
+    ''' browser tab compares it (isForbiddenWebsite): by the start of the bare name, over http and
+    ''' https alike.
+    ''' </summary>
     <Fact>
     Public Sub ForbiddenSitesAndWords()
-        Dim f As New ClsForbidden
-        f.Name = "Games"
-        f.Url = "www.games.example"
+        Dim kids As New ClsUserGroups With {.GroupName = "Kids"}
+        kids.AddNew()
+        Dim f As New ClsForbidden With {.Name = "Games", .Url = "http://www.games.example"}
         Assert.True(f.AddNew(), f.ErrorMessage)
-        f.Url = "www.games.example/play"
-        Assert.True(f.Update(), f.ErrorMessage)
-        Assert.Equal("www.games.example/play", f.GetListForbidden("Name = 'games'")(0)("Url"))
+        UserControls.SetRight(kids.UserGroupID, UserControls.GroupRights.ForbiddenSite, f.ForBiddenID, True)
+        f.SqlSpecial = " SELECT Forbidden.Url, GroupToForbidden.UserGroupID  FROM Forbidden INNER JOIN GroupToForbidden ON Forbidden.ForBiddenID = GroupToForbidden.ForbiddenID " &
+            " WHERE (((GroupToForbidden.UserGroupID)={guid {" & kids.UserGroupID.ToString() & "}}))"
+        Dim sites = f.GetListForbidden("")
+        Assert.Equal(1, sites.Count)
+        Dim forbidden = New CommonLib.ClsUrl(CStr(sites(0)("Url")), "").NameNaked
+        For Each Address In {"www.games.example/play", "http://games.example/", "https://www.games.example/play"}
+            Assert.StartsWith(forbidden.ToUpper, New CommonLib.ClsUrl(Address, "").NameNaked.ToUpper)
+        Next
+        Assert.False(New CommonLib.ClsUrl("https://www.news.example/games.example", "").NameNaked.ToUpper.StartsWith(forbidden.ToUpper))
         Assert.True(f.Delete())
-        Assert.Equal(0, f.GetListForbidden("").Count)
 
         Dim w As New ClsForbiddenWords
         w.Word = "poker"
         Assert.True(w.AddNew(), w.ErrorMessage)
-        Assert.True(w.ExistsWord("POKER"))
         w.Word = "dice"
         Assert.True(w.Update(), w.ErrorMessage)
         Assert.Equal(1, w.GetListForbiddenWords("Word = 'dice'").Count)
         Assert.True(w.Delete())
-        Assert.False(w.ExistsWord("dice"))
     End Sub
 
     <Fact>

@@ -20,9 +20,9 @@ Public Class CtrlHistory
         DataGridHistory.HideButton()
         Dim MyClsHistory As New Crm.ClsHistory
         MyClsHistory.DvwHistory.Sort = "NavigateDate Desc"
-        MyClsHistory.DvwHistory.RowFilter = "userID = '" & user.UserID.ToString & "'"
         DataGridHistory.History = MyClsHistory
-        DataGridHistory.BindData()
+        ' Through BindDataFilter, so the grid keeps the filter when it reloads after a change.
+        DataGridHistory.BindDataFilter("userID = '" & user.UserID.ToString & "'")
         DataGridHistory.SelectFirstRow()
 
     End Sub

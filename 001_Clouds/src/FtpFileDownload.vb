@@ -18,6 +18,7 @@ Public Class FtpFileDownload
     End Function
     Private WithEvents TestWorker As BackgroundWorker
     Private Sub TestWorker_DoWork(sender As Object, e As System.ComponentModel.DoWorkEventArgs) Handles TestWorker.DoWork
+        StrXml = Nothing
         Try
             xmlClient = New WebClient()
             StrXml =  xmlClient.DownloadString(New Uri(urlcheck, UriKind.Absolute))

@@ -14,11 +14,11 @@ Module GlobalInternet
         url = Replace(url, "%20", " ")
         If url.ToString.ToUpper.StartsWith("CALLTO:") Then
             Dim pro As New Process
-            Call System.Diagnostics.Process.Start("callto:" & Mid(url, 8))
+            Call System.Diagnostics.Process.Start(New ProcessStartInfo("callto:" & Mid(url, 8)) With {.UseShellExecute = True})
             Return True
         ElseIf url.ToString.ToUpper.StartsWith("MAILTO:") Then
             Dim pro As New Process
-            Call System.Diagnostics.Process.Start("mailto:" & Mid(url, 8))
+            Call System.Diagnostics.Process.Start(New ProcessStartInfo("mailto:" & Mid(url, 8)) With {.UseShellExecute = True})
             Return True
         ElseIf url.ToString.ToUpper.StartsWith("SPEAK:") Then
 

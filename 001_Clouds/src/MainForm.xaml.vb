@@ -1787,6 +1787,7 @@ Partial Public Class Main
         If m.Fetch(WindowsProgramID) Then
             Try
                 Dim proc As New Process
+                proc.StartInfo.UseShellExecute = True
                 ' A leading "$" skips the file-exists check, for names the shell resolves itself.
                 ' The "$" is stripped before starting, so "$notepad.exe" starts "notepad.exe".
                 If System.IO.File.Exists(m.FileName) = False And Strings.Left(m.FileName, 1) <> "$" Then

@@ -60,6 +60,8 @@ Public Class RsFeedAddToTables
             ' Single quotes are doubled so the guid stays one SQL string literal.
             dta2 = RssFeedItem.GetListRssFeedItem("RssFeedRootID = " & RssFeedRootID.ToString & " And guid = '" & Replace(feed.Items(i).guid, "'", "''") & "'")
             If dta2.Count = 0 Then
+                RssFeedItem.Clear()
+                RssFeedItem.exists = True
                 RssFeedItem.RssFeedRootID = RssFeedRootID
                 RssFeedItem.title = feed.Items(i).title
                 RssFeedItem.link = feed.Items(i).link

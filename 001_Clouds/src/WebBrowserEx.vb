@@ -34,7 +34,7 @@ Class WebBrowserEx
         End Sub
 
 
-        Public Sub NewWindow3(pDisp As Object, ByRef Cancel As Boolean, ByRef Flags As Object, <MarshalAs(UnmanagedType.BStr)> ByRef UrlContext As String, <MarshalAs(UnmanagedType.BStr)> ByRef Url As String)
+        Public Sub NewWindow3(pDisp As Object, ByRef Cancel As Boolean, ByRef Flags As Object, <MarshalAs(UnmanagedType.BStr)> ByRef UrlContext As String, <MarshalAs(UnmanagedType.BStr)> ByRef Url As String) Implements DWebBrowserEvents2.NewWindow3
             parent.urlNewWindow = Url
         End Sub
 

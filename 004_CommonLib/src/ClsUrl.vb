@@ -69,6 +69,9 @@ Public Class ClsUrl
             If _NameNaked.ToUpper.StartsWith("HTTP://") Then
                 _NameNaked = Mid(_NameNaked, Len("HTTP://") + 1)
             End If
+            If _NameNaked.ToUpper.StartsWith("HTTPS://") Then
+                _NameNaked = Mid(_NameNaked, Len("HTTPS://") + 1)
+            End If
             If _NameNaked.ToUpper.StartsWith("WWW.") Then
                 _NameNaked = Mid(_NameNaked, Len("WWW.") + 1)
             End If

@@ -67,7 +67,7 @@ Public Class CommonFunctions
         Try
             ' Process.Start hands the link to the shell, so each link or file opens in its
             ' registered handler. Failures show a message instead of reaching the caller.
-            System.Diagnostics.Process.Start(Link)
+            System.Diagnostics.Process.Start(New ProcessStartInfo(Link) With {.UseShellExecute = True})
         Catch ex As Exception
             MsgBox("Error navigating to link (" & ex.Message & ")")
         End Try
