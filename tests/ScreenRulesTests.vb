@@ -21,17 +21,30 @@ Public Class ScreenRulesTests
         Assert.Equal(AdminUserID, admin.UserID)
     End Sub
 
+    ''' <summary>
+    ''' A new item of a detail form (CtrlDetail.ShowForAddNew) is the logged-on user's: a restricted
+    ''' user finds what he added in his lists, another user of his group doesn't. A default that
+    ''' names the user (a password added for the chosen user) goes before.
+    ''' </summary>
     <Fact>
-    Public Sub DefaultValuesOfANewRecordAreSetByPropertyName()
-        Dim group = Guid.NewGuid
-        Dim f As New ClsFavorites With {.Name = "old"}
-        f.Clear()
-        Correction(f, New Hashtable From {{"Name", "Paper"}, {"GroupID", group.ToString}, {"UserID", AdminUserID}, {"PrivateItem", True}, {"Sequence", "4"}, {"DataGridSearch", "x"}})
-        Assert.Equal("Paper", f.Name)
-        Assert.Equal(group, f.GroupID)
-        Assert.Equal(AdminUserID, f.UserID)
-        Assert.True(f.PrivateItem)
-        Assert.Equal(4L, f.Sequence)
+    Public Sub WhatARestrictedUserAddsIsHis()
+        Dim kids As New ClsUserGroups With {.GroupName = "Kids", .UserCanAddPrivateLinks = True}
+        kids.AddNew()
+        Dim ann = Guid.NewGuid
+        LogOn(ann, kids.UserGroupID, False)
+        user.PrivateItem = kids.UserCanAddPrivateLinks
+        Dim c As New ClsClouds
+        NewRecord(c, New Hashtable From {{"GroupID", New ClsGroups().GetDefaultID}})
+        c.Name = "Mail"
+        c.Url = "http://mail.example"
+        Assert.True(c.AddNew(), c.ErrorMessage)
+        Assert.Equal({"Mail"}, New ClsClouds().GetListClouds("").Cast(Of DataRowView).Select(Function(r) CStr(r("Name"))))
+        Dim p As New ClsPsWds
+        NewRecord(p, New Hashtable From {{"UserID", AdminUserID}})
+        Assert.Equal(AdminUserID, p.UserID)
+
+        LogOn(Guid.NewGuid, kids.UserGroupID, False)
+        Assert.Equal(0, New ClsClouds().GetListClouds("").Count)
     End Sub
 
     <Fact>

@@ -2199,7 +2199,7 @@ Partial Public Class Main
                     Mappen.Add(fol.FullName)
                 Next
                 For Each favor As String In Mappen
-                    Dim strFavoritesFiles = My.Computer.FileSystem.GetFiles(favor, FileIO.SearchOption.SearchTopLevelOnly, "*.*")
+                    Dim strFavoritesFiles = My.Computer.FileSystem.GetFiles(favor, FileIO.SearchOption.SearchTopLevelOnly, "*.url")
 
                     Dim GroupName As String = System.IO.Path.GetFileName(favor)
                     If g.ExistsGroupName(GroupName) = False Then

@@ -178,7 +178,7 @@ Public Class ftpcom
                         If options.ViewWebCloud = 1 Then view = Words.Tree
                         If options.ViewWebCloud = 2 Then view = Words.Block
                         oWriter.WriteElementString("View", view)
-
+                        oWriter.WriteStartElement("items")
                         For i = 0 To myview.Count - 1
                             MyCnt.Fetch(myview(i)("ContactID"))
                             If Not MyCnt.ExcludeCloudWebsite Then
@@ -186,7 +186,6 @@ Public Class ftpcom
                                 Dim myviewDtl As DataView
                                 myviewDtl = MyDtl.GetListContactDetail("ContactID = '" & MyCnt.ContactID.ToString & "'")
                                 myviewDtl.Sort = "Sequence"
-                                oWriter.WriteStartElement("items")
                                 If Not MyCnt.Startpage = "" Then
                                     oWriter.WriteStartElement("WebCloud")
 

@@ -66,8 +66,7 @@ Public MustInherit Class CtrlDetail
 
     Public Sub ShowForAddNew()
         IsNew = True
-        Record.Clear()
-        Correction(Record, DefaulValues)
+        NewRecord(Record, DefaulValues)
         PutInformationOnTheSreen("Add new " & WordObject)
     End Sub
 

@@ -17,5 +17,7 @@ Public Class CtrlUsersDetail
 
     Protected Overrides Sub PutLists()
         CmbUserGroupID.Init(New Crm.ClsUserGroups().DvwUserGroups, "GroupName", "UserGroupID", Users.UserGroupID)
+        ' Only an administrator puts a user in another group, so no user makes himself one.
+        CmbUserGroupID.IsEnabled = user.Administrator
     End Sub
 End Class

@@ -4,6 +4,16 @@
 ''' </summary>
 Public Module DetailValues
     ''' <summary>
+    ''' A new record of a detail form: cleared, the logged-on user's (UserID, and PrivateItem as
+    ''' his group allows) where it has those properties, then the caller's defaults.
+    ''' </summary>
+    Public Sub NewRecord(ByVal Record As Object, ByVal DefaulValues As Hashtable)
+        Record.Clear()
+        Correction(Record, New Hashtable From {{"UserID", user.UserID}, {"PrivateItem", user.PrivateItem}})
+        Correction(Record, DefaulValues)
+    End Sub
+
+    ''' <summary>
     ''' Puts the defaults on the cleared record: a Guid property takes a Guid or its text; a key that
     ''' names no property of the record is passed over.
     ''' </summary>
