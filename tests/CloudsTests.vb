@@ -4,7 +4,7 @@ Imports Crm
 
 ''' <summary>
 ''' The program's own non-visual classes as its windows call them: news feeds, the IE favorites'
-''' shortcut files and the cloud website files of the upload.
+''' shortcut files and the download of a cloud website.
 ''' </summary>
 Public Class CloudsTests
     Inherits DatabaseTest

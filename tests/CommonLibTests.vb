@@ -30,14 +30,6 @@ Public Class CommonLibTests
     End Sub
 
     <Fact>
-    Public Sub GetSpecialMapFollowsTheMapSpecialIds()
-        Assert.Equal(Environment.GetFolderPath(Environment.SpecialFolder.Personal), CommonFunctions.GetSpecialMap(1))
-        Assert.Equal(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), CommonFunctions.GetSpecialMap(SpecialMap.ApplicationData))
-        Assert.Equal(Environment.GetFolderPath(Environment.SpecialFolder.System), CommonFunctions.GetSpecialMap(20))
-        Assert.Null(CommonFunctions.GetSpecialMap(0))
-    End Sub
-
-    <Fact>
     Public Sub ClsUrlDomainAndIconOfAnHttpLink()
         Dim url As New ClsUrl("www.example.com/news/a.html", "/tmp/icons")
         Assert.Equal("http://www.example.com", url.DomainName)

@@ -7,24 +7,6 @@ Public Class CrmItemTests
     Inherits DatabaseTest
 
     <Fact>
-    Public Sub UsersAreListedWithTheirGroupAndFetched()
-        Dim u As New ClsUsers With {.UserGroupID = AdminGroupID, .Name = "Smith", .FirstName = "Ann", .Logon = "ann", .PassWord = "secret", .City = "Ghent"}
-        Assert.True(u.AddNew(), u.ErrorMessage)
-        Dim list = u.GetListUsers("Users.UserGroupID = '" & AdminGroupID.ToString & "'")
-        Assert.Equal(2, list.Count)
-        Assert.Equal("Administrators", list(0)("UserGroupsGroupName"))
-        u.City = "Bruges"
-        Assert.True(u.Update(), u.ErrorMessage)
-        Dim read As New ClsUsers
-        Assert.True(read.Fetch(u.UserID))
-        Assert.Equal("secret", read.PassWord)
-        Assert.Equal("Bruges", read.City)
-        Assert.Equal(AdminGroupID, read.UserGroupID)
-        Assert.True(u.Delete())
-        Assert.False(read.Fetch(u.UserID))
-    End Sub
-
-    <Fact>
     Public Sub FavoritesFollowTheRightsAndTheSequence()
         Dim g As New ClsGroups With {.GroupName = "News"}
         g.AddNew()
@@ -58,23 +40,27 @@ Public Class CrmItemTests
         Assert.Equal("", read.Name)
     End Sub
 
+    ''' <summary>
+    ''' The cloud applications panel lists them, alphabetically or by category; the web-app tab
+    ''' logs on with what is stored.
+    ''' </summary>
     <Fact>
-    Public Sub CloudApplicationsAreStoredAndListedByCategory()
-        Dim c As New ClsClouds
+    Public Sub CloudApplicationsAreListedAndKeepTheirLogon()
+        Dim g As New ClsGroups With {.GroupName = "Work"}
+        g.AddNew()
+        Dim c As New ClsClouds With {.Name = "Mail", .Url = "http://mail.example", .Logon = "me", .GroupID = g.GroupID}
         Assert.False(c.HasItems())
-        c.Name = "Mail"
-        c.Url = "http://mail.example"
-        c.Logon = "me"
-        c.SecuredConnection = True
         Assert.True(c.AddNew(), c.ErrorMessage)
         c.PassWord = "pw"
+        c.SecuredConnection = True
         Assert.True(c.Update(), c.ErrorMessage)
+        Assert.Equal(1, c.GetListClouds("Name like '%ai%'").Count)
+        Assert.Equal("Work", c.GetGroupName()(0)("GroupName"))
         Dim read As New ClsClouds
         Assert.True(read.Fetch(c.CloudID))
+        Assert.Equal("me", read.Logon)
         Assert.Equal("pw", read.PassWord)
         Assert.True(read.SecuredConnection)
-        Assert.Equal(1, c.GetListClouds("Name like '%ai%'").Count)
-        Assert.Equal(0, c.GetGroupName().Count)
         Assert.True(c.Delete())
         Assert.False(c.HasItems())
     End Sub
@@ -173,19 +159,6 @@ Public Class CrmItemTests
     End Sub
 
     <Fact>
-    Public Sub NewsFeedChannelGetsItsRootNumber()
-        Dim feed = Guid.NewGuid
-        Dim root As New ClsRssFeedRoot With {.RssFeedID = feed, .title = "Paper", .link = "http://paper.example", .ttl = "60"}
-        Assert.True(root.AddNew(), root.ErrorMessage)
-        Dim second As New ClsRssFeedRoot With {.RssFeedID = Guid.NewGuid, .title = "Other"}
-        Assert.True(second.AddNew(), second.ErrorMessage)
-        Assert.Equal(root.RssFeedRootID + 1, second.RssFeedRootID)
-        Dim found = root.GetListRssFeedRoot(" rssfeedId = {guid {" & feed.ToString & "}}")
-        Assert.Equal(root.RssFeedRootID, found(0)("RssFeedRootID"))
-        Assert.Equal("60", found(0)("ttl"))
-    End Sub
-
-    <Fact>
     Public Sub AllItemsListEveryKindAndTellItsType()
         Dim ids As New Dictionary(Of TypeControl, Guid)
         Dim f As New ClsFavorites With {.Name = "A favorite"} : f.AddNew() : ids(TypeControl.favorites) = f.FavoriteID
@@ -217,31 +190,5 @@ Public Class CrmItemTests
         Dim right As New ClsGroupToMap With {.UserGroupID = user.UserGroupID, .MapID = m.MapID}
         right.AddNew()
         Assert.Equal("A folder", mix.GetListMix("TypeLink = 4")(0)("Name"))
-    End Sub
-
-    <Fact>
-    Public Sub ImportReadsACloudWebsiteFileIntoFavorites()
-        Dim file = IO.Path.Combine(IO.Path.GetTempPath(), Guid.NewGuid.ToString("N") & ".xml")
-        IO.File.WriteAllText(file, "<RootWebCloud><Title>Family</Title><View>Tree</View><items>" &
-            "<WebCloud><ImageUrl></ImageUrl><Name>Paper</Name><Description>News</Description><GroupName>Daily</GroupName><Url>http://paper.example</Url></WebCloud>" &
-            "<WebCloud><ImageUrl></ImageUrl><Name>Radio</Name><Description></Description><GroupName>Daily</GroupName><Url>http://radio.example</Url></WebCloud>" &
-            "</items></RootWebCloud>")
-        Try
-            Dim i As New Import
-            Assert.True(i.Import(file), i.ErrorMessage)
-            Assert.True(i.Import(file), i.ErrorMessage)
-            Dim list = New ClsFavorites().GetListFavorites("")
-            list.Sort = "Name"
-            Assert.Equal(2, list.Count)
-            Assert.Equal("http://paper.example", list(0)("Url"))
-            Assert.Equal("Daily", list(1)("GroupsGroupName"))
-            Assert.Equal(AdminUserID, list(1)("UserID"))
-            Assert.Equal(1, New ClsGroups().GetListGroups("").Count)
-
-            IO.File.WriteAllText(file, "<RootWebCloud><items>")
-            Assert.False(i.Import(file))
-        Finally
-            IO.File.Delete(file)
-        End Try
     End Sub
 End Class

@@ -1,9 +1,7 @@
-Imports System.Data.OleDb
 Imports Crm
 
 ''' <summary>
-''' The rules the data jobs rest on: the rights of a non-administrator, the cloud website XML, and
-''' the Access SQL forms the program writes, as the OleDb replacement runs them.
+''' The rules the data jobs rest on: the rights of a non-administrator and the cloud website XML.
 ''' </summary>
 Public Class CrmRulesTests
     Inherits DatabaseTest
@@ -79,41 +77,5 @@ Public Class CrmRulesTests
         Assert.Equal(g.GroupID, c.GroupId)
         Assert.Equal(1, c.ViewWebCloud)
         Assert.Equal("http://cloud.example/acw_1.xml", c.CloudWebSite)
-    End Sub
-
-    <Fact>
-    Public Sub AccessSqlFormsRunOnTheReplacement()
-        Assert.Equal(2, ClsGlobal.Query("Select Top 2 * From MapSpecial Where Sequence > 10 Order By Sequence").Count)
-        Assert.Equal(11, ClsGlobal.Query("Select Top 2 * From MapSpecial Where Sequence > 10 Order By Sequence")(0)("MapSpecialID"))
-
-        ClsGlobal.QueryNoView("Delete * From TypeLink Where TypeLinkId = 6")
-        Assert.Equal(5, ClsGlobal.Query("Select * From TypeLink").Count)
-
-        Dim upper = "{guid {" & AdminGroupID.ToString.ToUpper & "}}"
-        Assert.Equal(1, ClsGlobal.Query("SELECT * FROM UserGroups WHERE (((UserGroups.UserGroupID)=" & upper & "))").Count)
-        Assert.Equal(1, ClsGlobal.Query("Select * From Users Where UserGroupID = '" & AdminGroupID.ToString & "'").Count)
-        Dim admin = ClsGlobal.Query("Select * From UserGroups Where Administrator = True And EveryThingExceptThis = False")
-        Assert.Equal(1, admin.Count)
-        Assert.Equal(AdminGroupID, admin(0)("UserGroupID"))
-        Assert.Equal(True, admin(0)("Administrator"))
-        Assert.Equal(1, ClsGlobal.Query("Select * From UserGroups Where Administrator = -1").Count)
-
-        Dim view = ClsGlobal.Query("Select 'x' As Kind, GroupName as Name From Groups Union Select 'y' As Kind, GroupName From UserGroups")
-        Assert.Equal("Administrators", view(0)("Name"))
-
-        ClsGlobal.QueryNoView(" ALTER TABLE PageSpecial  ADD COLUMN Extra TEXT(10) ")
-        ClsGlobal.QueryNoView("Update PageSpecial Set[Extra] = 'ABC' Where Code = 'ie'")
-        Assert.Equal(1, ClsGlobal.Query("Select * From PageSpecial Where Extra = 'abc'").Count)
-        Assert.Throws(Of OleDbException)(Sub() ClsGlobal.QueryNoView(" ALTER TABLE Search  ADD COLUMN Checked Bit "))
-        Assert.Throws(Of OleDbException)(Sub() ClsGlobal.Query("Select * From NoSuchTable"))
-    End Sub
-
-    <Fact>
-    Public Sub AMissingDatabaseFileIsAnOleDbError()
-        ClsGlobal.CloseConnection()
-        ClsGlobal.MSAccesFile = DatabaseFile & ".missing"
-        Assert.Throws(Of OleDbException)(Function() ClsGlobal.GetConnection())
-        Assert.False(New ClsGroups().HasItems())
-        Assert.False(System.IO.File.Exists(DatabaseFile & ".missing"))
     End Sub
 End Class

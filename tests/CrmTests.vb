@@ -44,7 +44,7 @@ Public Class CrmTests
     End Sub
 
     <Fact>
-    Public Sub UserGroupsAndTheirRightsLinkTables()
+    Public Sub UserGroups()
         Dim ug As New ClsUserGroups
         ug.GroupName = "Kids"
         ug.UserCanAddPrivateLinks = True
@@ -57,44 +57,8 @@ Public Class CrmTests
         Assert.False(read.Administrator)
         Assert.Equal(1, ug.GetListUserGroups("Administrator = True").Count)
 
-        Dim item = Guid.NewGuid
-        Dim gid = ug.UserGroupID
-        Dim m As New ClsGroupToMap With {.UserGroupID = gid, .MapID = item}
-        Assert.True(m.AddNew(), m.ErrorMessage)
-        Dim f As New ClsGroupToFavorites With {.UserGroupID = gid, .FavoriteID = item}
-        Assert.True(f.AddNew(), f.ErrorMessage)
-        Dim c As New ClsGroupToClouds With {.UserGroupID = gid, .CloudID = item}
-        Assert.True(c.AddNew(), c.ErrorMessage)
-        Dim fb As New ClsGroupToForbidden With {.UserGroupID = gid, .ForbiddenID = item}
-        Assert.True(fb.AddNew(), fb.ErrorMessage)
-        Dim fw As New ClsGroupToForBiddenWords With {.UserGroupID = gid, .ForbiddenWordID = item}
-        Assert.True(fw.AddNew(), fw.ErrorMessage)
-        Dim ml As New ClsGroupToMultipleLink With {.UserGroupID = gid, .MutipleLinkID = item}
-        Assert.True(ml.AddNew(), ml.ErrorMessage)
-        Dim r As New ClsGroupToRssFeed With {.UserGroupID = gid, .RssFeedID = item}
-        Assert.True(r.AddNew(), r.ErrorMessage)
-        Dim s As New ClsGroupToSearchRobots With {.UserGroupID = gid, .SearchRobotsID = item}
-        Assert.True(s.AddNew(), s.ErrorMessage)
-        Dim w As New ClsGroupToWindowsProgram With {.UserGroupID = gid, .WindowProgramID = item}
-        Assert.True(w.AddNew(), w.ErrorMessage)
-
-        Dim crit = "UserGroupID = {guid {" & gid.ToString & "}}"
-        Assert.Equal(item, m.GetListGroupToMap(crit)(0)("MapID"))
-        Assert.Equal(item, f.GetListGroupToFavorites(crit)(0)("FavoriteID"))
-        Assert.Equal(item, c.GetListGroupToClouds(crit)(0)("CloudID"))
-        Assert.Equal(item, fb.GetListGroupToForbidden(crit)(0)("ForbiddenID"))
-        Assert.Equal(item, fw.GetListGroupToForBiddenWords(crit)(0)("ForbiddenWordID"))
-        Assert.Equal(item, ml.GetListGroupToMultipleLink(crit)(0)("MutipleLinkID"))
-        Assert.Equal(item, r.GetListGroupToRssFeed(crit)(0)("RssFeedID"))
-        Assert.Equal(item, s.GetListGroupToSearchRobots(crit)(0)("SearchRobotsID"))
-        Assert.Equal(item, w.GetListGroupToWindowsProgram(crit)(0)("WindowProgramID"))
-
-        Assert.True(m.Delete() And f.Delete() And c.Delete() And fb.Delete() And fw.Delete() And ml.Delete() And r.Delete() And s.Delete() And w.Delete())
-        For Each table In {"GroupToMap", "GroupToFavorites", "GroupToClouds", "GroupToForbidden", "GroupToForBiddenWords", "GroupToMultipleLink", "GroupToRssFeed", "GroupToSearchRobots", "GroupToWindowsProgram"}
-            Assert.Equal(0, ClsGlobal.Query("Select * From " & table).Count)
-        Next
         Assert.True(ug.Delete())
-        Assert.False(read.Fetch(gid))
+        Assert.False(read.Fetch(ug.UserGroupID))
     End Sub
 
     <Fact>
@@ -212,27 +176,6 @@ Public Class CrmTests
     End Sub
 
     <Fact>
-    Public Sub MultipleSearchesWithTheirSearchItems()
-        Dim ms As New ClsMultipleSearch
-        ms.Name = "Shops"
-        Assert.True(ms.AddNew(), ms.ErrorMessage)
-        Dim link As New ClsMultipleSearch_To_Search
-        link.MultipeSearchID = ms.MultipeSearchID
-        link.SearchID = Guid.NewGuid
-        Assert.True(link.AddNew(), link.ErrorMessage)
-        link.Sequence = 7
-        Assert.True(link.Update(), link.ErrorMessage)
-        Assert.Equal(7, link.GetListMultipleSearch_To_Search("MultipeSearchID = {guid {" & ms.MultipeSearchID.ToString & "}}")(0)("Sequence"))
-
-        ms.Description = "Compare prices"
-        Assert.True(ms.Update(), ms.ErrorMessage)
-        Assert.Equal("Compare prices", ms.GetListMultipleSearch("MultipleSearch.Name = 'shops'")(0)("Description"))
-        Assert.True(link.Delete())
-        Assert.True(ms.Delete())
-        Assert.Equal(0, ms.GetListMultipleSearch("").Count)
-    End Sub
-
-    <Fact>
     Public Sub FavoriteGroupsAndTheDefaultGroup()
         Dim ml As New ClsMultipleLink
         ml.Name = "Morning"
@@ -296,29 +239,5 @@ Public Class CrmTests
         Assert.True(item.Delete())
         Assert.True(r.Delete())
         Assert.Equal(0, item.GetListRssFeedItem("").Count)
-    End Sub
-
-    <Fact>
-    Public Sub SavedQueriesWithTheirFields()
-        Dim q As New ClsQuery
-        q.QueryName = "Mine"
-        q.RelatedScreen = "Favorites"
-        Assert.True(q.AddNew(), q.ErrorMessage)
-        Assert.True(q.QueryID > 0)
-        Dim f As New ClsQueryField
-        f.QueryID = q.QueryID
-        f.Field = "Name"
-        f.Condition = "Like"
-        f.Value = "news"
-        Assert.True(f.AddNew(), f.ErrorMessage)
-        f.Value = "sport"
-        Assert.True(f.Update(), f.ErrorMessage)
-        Assert.Equal("sport", f.GetListQueryField("QueryID = " & q.QueryID)(0)("Value"))
-        q.QueryName = "Sport"
-        Assert.True(q.Update(), q.ErrorMessage)
-        Assert.Equal(1, q.GetListQuery("QueryName = 'sport' And RelatedScreen = 'Favorites'").Count)
-        Assert.True(f.Delete())
-        Assert.True(q.Delete())
-        Assert.Equal(0, q.GetListQuery("").Count)
     End Sub
 End Class

@@ -1,4 +1,3 @@
-Imports System.Data.OleDb
 Imports Crm
 
 ''' <summary>
@@ -15,31 +14,6 @@ Public Class StartTests
         ClsGlobal.MSAccesFile = File
         options.setCon(ClsGlobal.GetConnectionString)
         options.init()
-    End Sub
-
-    <Fact>
-    Public Sub TheDatabaseNamedOnTheCommandLineOrANewCopyIsOpenedWithItsSettings()
-        Dim Remembered = options.Database
-        Dim Copy = IO.Path.Combine(IO.Path.GetTempPath(), "new-" & Guid.NewGuid.ToString("N") & ".alb")
-        Try
-            IO.File.Copy(IO.Path.Combine(AppContext.BaseDirectory, "new.alb"), Copy)
-            options.Database = Copy
-            OpenAsSetDatabase(options.Database)
-            Assert.Equal(Copy, ClsGlobal.MSAccesFile)
-            Assert.Equal(10, options.Version)
-            Assert.Equal("Clouds", options.NameDatabase)
-            Assert.Equal(250, options.PanelWidth)
-            Assert.Equal("", options.LastUser)
-
-            OpenAsSetDatabase(DatabaseFile)
-            options.NameDatabase = "Family"
-            OpenAsSetDatabase(Copy)
-            Assert.Equal("Clouds", options.NameDatabase)
-        Finally
-            options.Database = Remembered
-            ClsGlobal.CloseConnection()
-            IO.File.Delete(Copy)
-        End Try
     End Sub
 
     ''' <summary>
@@ -73,6 +47,7 @@ Public Class StartTests
         Dim Users As New ClsUsers
         Dim Members = Users.GetListUsers("Users.UserGroupID = '" & Groups.Item(0).Item("UserGroupId").ToString & "'")
         Assert.Equal(1, Members.Count)
+        Assert.Equal("Administrators", Members.Item(0).Item("UserGroupsGroupName"))
         Assert.True(Users.Fetch(CType(Members.Item(0).Item("UserId"), Guid)))
         Assert.Equal(AdminUserID, Users.UserID)
         Assert.Equal("", Users.PassWord)

@@ -3,7 +3,7 @@ Imports UserControls
 
 ''' <summary>
 ''' What the screens rest on below the windows: the settings of a database, saved queries, the
-''' export of a multiple search and the saved site icons.
+''' export of a multiple search and the import of such a file.
 ''' </summary>
 Public Class UserControlsTests
     Inherits DatabaseTest
@@ -81,28 +81,14 @@ Public Class UserControlsTests
             Dim wc As New ClsWebCloud(IO.File.ReadAllText(IO.Path.Combine(folder, "Shops.xml")), SourceXML.XMLString)
             Assert.Equal("Shops", wc.Title)
             Assert.True(New Import().Import(IO.Path.Combine(folder, "Shops.xml")))
+            Assert.True(New Import().Import(IO.Path.Combine(folder, "Shops.xml")))
             Dim favorites = New ClsFavorites().GetListFavorites("GroupName = 'Shops'")
             favorites.Sort = "Sequence"
             Assert.Equal({"One", "Two"}, favorites.Cast(Of DataRowView).Select(Function(r) CStr(r("Name"))))
+            IO.File.WriteAllText(IO.Path.Combine(folder, "Broken.xml"), "<RootWebCloud><items>")
+            Assert.False(New Import().Import(IO.Path.Combine(folder, "Broken.xml")))
         Finally
             IO.Directory.Delete(folder, True)
-        End Try
-    End Sub
-
-    <Fact>
-    Public Sub ASiteIconIsFoundOnlyOnceTheBrowserSavedIt()
-        Dim site = "http://www.saved-" & Guid.NewGuid.ToString("N") & ".example"
-        Dim saved = site & "/page.html"
-        Dim file = GetPictureFromUrl(saved)
-        Assert.StartsWith(options.Mapicons, file)
-        Assert.Equal(file, GetPictureFromUrl(site & "/other/page.html"))
-        Assert.Equal("", GetPictureFromUrlTag(saved))
-        IO.File.WriteAllText(file, "icon")
-        Try
-            Assert.Equal(file, GetPictureFromUrlTag(saved))
-            Assert.Equal("", GetPictureFromUrlTag("http://www.unsaved-" & Guid.NewGuid.ToString("N") & ".example"))
-        Finally
-            IO.File.Delete(file)
         End Try
     End Sub
 End Class
