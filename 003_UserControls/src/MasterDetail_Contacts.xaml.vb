@@ -7,8 +7,7 @@ Public Class MasterDetail_Contacts
         InitializeComponent()
         DataGridContacts.Contacts = New Crm.ClsContacts
         DataGridContacts.BindData()
-        DataGridContacts_SelectionChanged(Guid.Empty)
-        DataGridContacts.SelectFirstRow()
+        If Not DataGridContacts.SelectFirstRow() Then DataGridContacts_SelectionChanged(Guid.Empty)
     End Sub
 
     ''' <summary>
