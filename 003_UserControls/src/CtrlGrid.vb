@@ -172,12 +172,12 @@ Public MustInherit Class CtrlGrid
     End Sub
 
     Public Sub UpdateRecord()
-        If Redirect Then
-            RaiseEvent Click_Update(List.SelectedItem)
-            Return
-        End If
         If List.SelectedItem Is Nothing Then
             MsgBox("Select first a Row", MsgBoxStyle.Information, Nothing)
+            Return
+        End If
+        If Redirect Then
+            RaiseEvent Click_Update(List.SelectedItem)
             Return
         End If
         Dim ID = SelectValue
@@ -192,12 +192,12 @@ Public MustInherit Class CtrlGrid
     ''' </summary>
     Public Sub DeleteRecord()
         Dim Rv As DataRowView = List.SelectedItem
-        If Redirect Then
-            RaiseEvent Click_Delete(Rv)
-            Return
-        End If
         If Rv Is Nothing Then
             MsgBox("Select first a Row", MsgBoxStyle.Information, Nothing)
+            Return
+        End If
+        If Redirect Then
+            RaiseEvent Click_Delete(Rv)
             Return
         End If
         If Not clsMessageBox.MessageBoxYesNo("Do you want to delete the current record " & Rv(NameColumn).ToString & "?", "Delete", Window.GetWindow(Me)) Then Return
