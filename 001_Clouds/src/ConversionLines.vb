@@ -41,6 +41,10 @@ Module ConversionLines
                         Case "BR", "EM", "/EM", "B"
                             bFoundHtml = True
                             Dim r As New Run
+                            If nextOpenPos = 0 Then
+                                nextOpenPos = Len(zin) + 1
+                                nextclosePos = Len(zin)
+                            End If
                             r.Foreground = Brushes.Blue
                             r.Text = Mid(zin, closePos + 1, nextOpenPos - closePos - 1)
                             sp.Inlines.Add(New Bold(r))
