@@ -5,10 +5,10 @@ Public Class FtpFileDownload
     Public Event Respons(ByVal stringXMl As String)
     Public Event ResponsPassive(ByVal Exist As Boolean)
     Public Function GetCloudWebsite(ByVal url As String, ByVal passive As Boolean)
-        urlcheck = url
         If busy = True Then
             Exit Function
         End If
+        urlcheck = url
         Ispassive = passive
         busy = True
         TestWorker = New BackgroundWorker()
@@ -22,9 +22,11 @@ Public Class FtpFileDownload
         Try
             xmlClient = New WebClient()
             StrXml =  xmlClient.DownloadString(New Uri(urlcheck, UriKind.Absolute))
+            xmlClient.Dispose()
             Dim Pos As Integer = InStr(1, StrXml, "<")
-            StrXml = Mid(StrXml, Pos)
+            If Pos > 0 Then StrXml = Mid(StrXml, Pos) Else StrXml = Nothing
         Catch ex As Exception
+            If xmlClient IsNot Nothing Then xmlClient.Dispose()
             xmlClient = Nothing
         End Try
     End Sub
@@ -50,6 +52,6 @@ Public Class FtpFileDownload
     Dim StrXml As String
     Dim Ispassive As Boolean
     Dim wbexist As Boolean
-    Dim xmlClient As New System.Net.WebClient
+    Dim xmlClient As System.Net.WebClient
 #End Region
 End Class
