@@ -23,6 +23,7 @@ Module GlobalInternet
         ElseIf url.ToString.ToUpper.StartsWith("SPEAK:") Then
 
             Dim MySpeak As New Speech.Synthesis.SpeechSynthesizer
+            AddHandler MySpeak.SpeakCompleted, Sub(s, e) DirectCast(s, Speech.Synthesis.SpeechSynthesizer).Dispose()
             If Not Mid(url, 7) = "" Then
                 MySpeak.SpeakAsync(Mid(url, 7))
             Else
