@@ -114,6 +114,7 @@ Public Class CtrlInternet
             CtrlWebCloud.VisibleHPMakeCloudWebsit(Visibility.Collapsed)
             PanelWebCloudVisible()
             CtrlWebCloud.Loading()
+            UrlCloud = objWebCloud.UrlCloudWebSite
             ftpDownload.GetCloudWebsite(objWebCloud.UrlCloudWebSite, False)
 
         Else
@@ -306,16 +307,17 @@ Public Class CtrlInternet
             Url = Left(Url, I - 1)
             If Url.ToUpper.StartsWith("HTTP://WWW.WEBPORTAL.EXAMPLE") Then
                 ' For the portal host, the browser goes to the portal's fixed page whenever the
-                ' whole of UrlCloud differs from the prefix followed by DEFAULT.XML.
-                If UrlCloud.ToUpper <> Words.PrefixWebCloud.ToUpper + "DEFAULT.XML" Then
+                ' file name differs from the prefix followed by DEFAULT.XML.
+                If UrlFile.ToUpper <> Words.PrefixWebCloud.ToUpper + "DEFAULT.XML" Then
                     Url = "HTTP://WWW.WEBPORTAL.EXAMPLE/cwdefault.html"
                 End If
             End If
         End If
 
         ' LoadingStart is set before navigating so the IsLoading getter starts polling; LoadingEnd
-        ' is left as it is.
+        ' is cleared for the new load.
         LoadingStart = True
+        LoadingEnd = False
         IsLoading = True
         Try
             If Url.ToUpper.StartsWith("FILE:///") Then
@@ -349,8 +351,8 @@ Public Class CtrlInternet
             ' An address that fails here or in Navigate lands in the Catch below.
             Dim uri As New Uri(Url, UriKind.RelativeOrAbsolute)
             _Url = Url
-            ' Secure mode is switched off for the load and restored in EndLoading, so the two
-            ' calls must stay paired.
+            ' Secure mode is switched off for the load and restored in EndLoading, or where the
+            ' load is dropped, so the calls must stay paired.
             If Behavior.SecuredConnection Then
                 ObjSecure.SetOff()
             End If
@@ -360,6 +362,7 @@ Public Class CtrlInternet
             WaitingCtl.End()
             IsLoading = False
             LoadingEnd = True
+            If Behavior.SecuredConnection Then ObjSecure.SetToOriginal()
             MessageBox.Show("The Address URI must be absolute eg 'http://www.microsoft.com'" & Url)
         End Try
     End Sub
@@ -421,9 +424,10 @@ Public Class CtrlInternet
     Private Sub Brw_LoadCompleted() Handles Brw.LoadCompleted
         Dim word As String
         If user.ForBiddenWords.Count > 0 Then
-            If HasForbiddenWords(GetPageSource.ToUpper, word) Then
+            If HasForbiddenWords(If(GetPageSource(), "").ToUpper, word) Then
                 LoadingEnd = True
                 IsLoading = False
+                If Behavior.SecuredConnection Then ObjSecure.SetToOriginal()
                 RaiseEvent Forbidden(UniqueIdentifier, word, EforbiddenType.Word)
                 Exit Sub
             End If
@@ -810,13 +814,13 @@ Public Class CtrlInternet
     End Sub
     ''' <summary>
     ''' Puts the text on the clipboard and also types it into whatever has keyboard focus, waiting
-    ''' until the keys are processed. SendKeys treats characters such as + ^ % ~ ( ) { } as key
-    ''' codes, so values containing them are not typed literally.
+    ''' until the keys are processed. Characters such as + ^ % ~ ( ) { } [ ] are wrapped in
+    ''' braces so SendKeys types them literally.
     ''' </summary>
     Public Function sendkeys(ByVal Txt As String)
         Clipboard.SetData(DataFormats.Text, Txt)
 
-        My.Computer.Keyboard.SendKeys(Txt, True)
+        My.Computer.Keyboard.SendKeys(System.Text.RegularExpressions.Regex.Replace(Txt, "[+^%~(){}\[\]]", "{$0}"), True)
     End Function
     Private Sub HPCopyLogon_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles HPCopyLogon.Click
         sendkeys(Logon.LogonID)
@@ -953,6 +957,7 @@ Public Class CtrlInternet
             e.Cancel = True
             CancelNavigation = False
             IsLoading = False
+            If Behavior.SecuredConnection Then ObjSecure.SetToOriginal()
             ' LoadingEnd stays False here, so if a load had started, the IsLoading getter keeps
             ' polling the page still shown.
             LoadingEnd = False
@@ -968,6 +973,7 @@ Public Class CtrlInternet
             e.Cancel = True
             IsLoading = False
             LoadingEnd = True
+            If Behavior.SecuredConnection Then ObjSecure.SetToOriginal()
             ' The event carries the full address, not the entry held in site.
             RaiseEvent Forbidden(UniqueIdentifier, Url, EforbiddenType.Site)
             Exit Sub
@@ -987,6 +993,7 @@ Public Class CtrlInternet
                         IsLoading = False
                         LoadingEnd = True
                         ChildExist = True
+                        If Behavior.SecuredConnection Then ObjSecure.SetToOriginal()
                         RaiseEvent RedirectNavigating(Url, "", "", UniqueIdentifier, Me.Behavior.ConfirmationBeforeClose)
                         Exit Sub
                     End If 'not possible for new sreen, will be processed later
@@ -998,6 +1005,7 @@ Public Class CtrlInternet
                 ' CancelNavigation holds for one navigation only and is cleared as soon as it
                 ' cancels one.
                 CancelNavigation = False
+                If Behavior.SecuredConnection Then ObjSecure.SetToOriginal()
                 IsLoading = False
                 LoadingEnd = False
                 Exit Sub
@@ -1701,6 +1709,7 @@ Public Class CtrlInternet
             'panel connection failure
             PanelWebCloudInVisible()
             clsMessageBox.MessageBoxOK("This site has no associated cloud website. Surf to webportal.example to see an example from an associated cloud website  ", "Nothing found", Window.GetWindow(Me))
+            webCloudLoading = False
             WaitingCtl.End()
            Exit Sub
         End If
