@@ -223,13 +223,13 @@ Public Class MultipeSearchItems
                     ' keywords.
                     googleStr = googleStr.Replace("ZZZZZ", c.Url)
                     c.urlSearch = googleStr
-                    ' Only spaces are encoded: "red car" becomes "red+car". value must not be
-                    ' Nothing while the list has items.
-                    c.urlSearch = Replace(c.urlSearch, "XYZ", value.Replace(" ", "+"))
+                    ' Keywords are escaped for the query string, spaces as "+": "red car" becomes
+                    ' "red+car". value must not be Nothing while the list has items.
+                    c.urlSearch = Replace(c.urlSearch, "XYZ", Uri.EscapeDataString(value).Replace("%20", "+"))
 
                 Else
                     ' Non-Google items use their own Url as the template.
-                    c.urlSearch = Replace(c.Url, "XYZ", value.Replace(" ", "+"))
+                    c.urlSearch = Replace(c.Url, "XYZ", Uri.EscapeDataString(value).Replace("%20", "+"))
                 End If
 
             Next
