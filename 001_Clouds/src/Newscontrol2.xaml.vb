@@ -58,7 +58,9 @@ Partial Public Class Newscontrol2
             AddToTable.add(RsFeed, RssFeedID)
             cltfeed.LastUpdate = DateTime.Now
             cltfeed.Update()
-        Catch
+        Catch ex As Exception
+            HasError = True
+            ErrorMessage = ex.Message
         End Try
 
 
@@ -184,7 +186,7 @@ Partial Public Class Newscontrol2
 
             cltitem.Read = True
             cltitem.Update()
-            RaiseEvent HyperlinkClick(cltitem.link, Me.Name, CStr(New Guid = Guid.Empty), UniqueIdentifier, False)
+            RaiseEvent HyperlinkClick(cltitem.link, Me.Name, Guid.NewGuid().ToString(), UniqueIdentifier, False)
         End If
     End Sub
     Public Sub ChkKeepClick(ByVal sender As Object, ByVal e As RoutedEventArgs)
