@@ -16,9 +16,9 @@ Partial Public Class ScrPsWdsGrid
         Dim ClsSrv As New ClsPsWds
         DataGridPsWds.PsWds = ClsSrv
         DataGridPsWds.BindData()
-        DataGridPsWds.SelectFirstRow()
         ' This shows only rows of the current UserID.
         DataGridPsWds.BindDataFilter("UserID = '" & Trim(user.UserID.ToString) & "'")
+        DataGridPsWds.SelectFirstRow()
         ' New rows get the same UserID string the filter uses, so they stay inside the filtered
         ' view.
         DataGridPsWds.DefaulValues("UserID") = user.UserID.ToString
