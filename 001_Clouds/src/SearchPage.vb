@@ -60,9 +60,9 @@ Public Class SearchPage
                 Dim max As Integer = I.TextPart.TextBlockItems.MaxLengthItem
                 If Not max = -1 Then
                 End If
+                items.Add(I)
                 If Laaste Then Exit Do
                 index = Infattringstravern
-                items.Add(I)
             End If
 
         Loop
@@ -283,7 +283,7 @@ Public Class Tag
 
                 start_a = InStr(1, Data, Chr(34))
 
-                If start_a = 0 Then Exit Do
+                If start_a = 0 OrElse Trim(Left(Data, start_a - 1)) <> "" Then Exit Do
 
                 end_s = InStr(start_a + 1, Data, Chr(34))
                 If end_s = 0 Then Exit Do
@@ -477,12 +477,12 @@ Public Class TextA
             start_a = InStr(index, txt, "<A")
             If Not start_a = 0 Then
                 end_s = InStr(start_a, txt, "</A>")
-                If end_s = 0 Then Exit Do
 
                 If start_a > 1 Then
                     Dim tbw As New txtBlock(Left(txt, start_a - 1))
                     TextBlockItems.Add(tbw)
                 End If
+                If end_s = 0 Then Exit Do
                 ' The +4 includes the four characters of "</A>".
                 Dim t As New Tag(Mid(txt, start_a, end_s - start_a + 4))
                 Tags.Add(t)
