@@ -685,6 +685,8 @@ Public Sub SearchPageFinisched(ByVal links As List(Of Clouds.HLinks), ByVal pare
     If List.Count > 1 Then
         For i2 As Integer = List.Count - 1 To 1 Step -1
             If List.Count - 1 > i2 Then
+                Me.Item(i2).Browser.RegularClose = True
+                Me.Item(i2).close()
                 List.RemoveAt(i2)
             End If
             If BasicTabControl.Items.Count - 1 > i2 Then
