@@ -50,7 +50,9 @@ Class WebBrowserEx
         Public Sub NavigateError(pDisp As Object, ByRef URL As Object, ByRef frame As Object, ByRef statusCode As Object, ByRef cancel As Boolean) Implements DWebBrowserEvents2.NavigateError
             ' URL, frame and statusCode arrive as Object and are converted with CStr and CInt
             ' before the event is raised.
-            parent.OnNavigateError(New WebBrowserNavigateErrorEventArgs(CStr(URL), CStr(frame), CInt(statusCode), cancel))
+            Dim e As New WebBrowserNavigateErrorEventArgs(CStr(URL), CStr(frame), CInt(statusCode), cancel)
+            parent.OnNavigateError(e)
+            cancel = e.Cancel
         End Sub
     End Class
 
@@ -119,7 +121,7 @@ Class WebBrowserEx
         Try
             objOleCmdTarget = CType(Me.Document.DomDocument, IOleCommandTarget)
             ' Runs command Find (1) with no input and no output.
-            objOleCmdTarget.Exec(cmdGUID, oCommands.Find, 0&, objNull, objNull)
+            objOleCmdTarget.Exec(cmdGUID, CUInt(oCommands.Find), 0UI, objNull, objNull)
         Catch ex As Exception
             ' Only the message and InnerException are carried over, not the caught exception's own
             ' type or stack.
@@ -138,7 +140,7 @@ Class WebBrowserEx
     <ComImport(), InterfaceType(ComInterfaceType.InterfaceIsIUnknown), Guid("b722bccb-4e68-101b-a2bc-00aa00404770")> _
     Public Interface IOleCommandTarget
         Sub QueryStatus(ByRef pguidCmdGroup As Guid, ByVal cCmds As UInt32, <MarshalAs(UnmanagedType.LPArray, SizeParamIndex:=1)> ByVal prgCmds As OLECMD, ByRef pCmdText As OLECMDTEXT)
-        Sub Exec(ByRef pguidCmdGroup As Guid, ByVal nCmdId As Long, ByVal nCmdExecOpt As Long, ByRef pvaIn As Object, ByRef pvaOut As Object)
+        Sub Exec(ByRef pguidCmdGroup As Guid, ByVal nCmdId As UInt32, ByVal nCmdExecOpt As UInt32, ByRef pvaIn As Object, ByRef pvaOut As Object)
     End Interface
 
     ''' <summary>
@@ -163,10 +165,9 @@ Class WebBrowserEx
         DLCTL_DOWNLOADONLY = &H800L
         DLCTL_FORCEOFFLINE = &H10000000L
         ''' <summary>
-        ''' Shares &amp;H800 with DLCTL_DOWNLOADONLY, so the two members are equal and cannot be
-        ''' told apart.
+        ''' Turns off behaviors in the download control settings.
         ''' </summary>
-        DLCTL_NO_BEHAVIORS = &H800L
+        DLCTL_NO_BEHAVIORS = &H8000L
         DLCTL_NO_CLIENTPULL = &H20000000L
         DLCTL_NO_DLACTIVEXCTLS = &H400L
         DLCTL_NO_FRAMEDOWNLOAD = &H1000L
