@@ -579,10 +579,11 @@ Public Class ClsContactDetail
         ' cached list is loaded, and that row depends on any sort GetNewSequence has applied.
         If Me.DvwContactDetail.Count = 0 Then
             Me.GetDefaulValues()
-            Me.AddNew()
+            Return Me.AddNew()
 
         Else
-            Me.Fetch(New System.Guid(CStr(DvwContactDetail(0)("ContactDetailID"))))
+            Dim Converter As System.ComponentModel.GuidConverter = New System.ComponentModel.GuidConverter
+            Return Me.Fetch(New System.Guid(Converter.ConvertToString(DvwContactDetail(0)("ContactDetailID"))))
         End If
     End Function
     ''' <summary>
