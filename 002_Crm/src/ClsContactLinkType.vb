@@ -291,9 +291,9 @@ Public Class ClsContactLinkType
         ' An empty table gets one new row built from the default values instead of a fetch.
         If DvwContactLinkType.Count = 0 Then
             GetDefaulValues()
-            AddNew()
+            Return AddNew()
         Else
-            Fetch(CInt(DvwContactLinkType(0)("ContactLinkTypeID")))
+            Return Fetch(CInt(DvwContactLinkType(0)("ContactLinkTypeID")))
         End If
     End Function
     Public Sub GetDefaulValues()
