@@ -400,9 +400,10 @@ End Function
         ' cached list is loaded.
         If DvwContactView.Count = 0 Then
             GetDefaulValues()
-            AddNew()
+            FetchFirst = AddNew()
+            ResetList()
         Else
-            Fetch(CInt(DvwContactView(0)("Number")))
+            FetchFirst = Fetch(CInt(DvwContactView(0)("Number")))
         End If
 
     End Function
