@@ -549,9 +549,9 @@ Public XmlFileName As String
     Public Function FetchFirst() As Boolean
         If DvwContacts.Count = 0 Then
             GetDefaulValues()
-            Addnew()
+            Return Addnew()
         Else
-            Fetch(New Guid(CStr(DvwContacts(0).Item("ContactID"))))
+            Return Fetch(New Guid(Convert.ToString(DvwContacts(0).Item("ContactID"))))
         End If
     End Function
     Public Sub GetDefaulValues()
