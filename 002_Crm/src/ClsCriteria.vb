@@ -106,8 +106,8 @@ Public Class ClsCriteria
 
         Select Case HasWhere
             Case True
-                ' An existing Where clause is kept and the filter is appended with And.
-                Sql = BasicSqlStart & " And (" & Wheresql & ")"
+                ' An existing Where clause is kept in parentheses and the filter is appended with And.
+                Sql = Left(BasicSqlStart, PositionWhere + 4) & " (" & Mid(BasicSqlStart, PositionWhere + 5) & ") And (" & Wheresql & ")"
             Case False
                 Sql = BasicSqlStart & " Where (" & Wheresql & ")"
         End Select
@@ -146,10 +146,10 @@ Public Class ClsCriteria
 
     Public Sub Analyze()
         PositionOrder = HasSqlWord("Order")
-        If PositionOrder <> -1 Then HasOrder = True
+        HasOrder = (PositionOrder <> -1)
 
         PositionWhere = HasSqlWord("Where")
-        If PositionWhere <> -1 Then HasWhere = True
+        HasWhere = (PositionWhere <> -1)
     End Sub
 
     ''' <summary>
