@@ -461,9 +461,9 @@ Public Class ClsForbidden
         If DvwForbidden.Count = 0 Then
             GetDefaulValues()
 
-            AddNew()
+            FetchFirst = AddNew()
         Else
-            Fetch(New Guid(CStr(DvwForbidden.Item(0)("ForBiddenID"))))
+            FetchFirst = Fetch(CType(DvwForbidden.Item(0)("ForBiddenID"), Guid))
         End If
     End Function
 
