@@ -420,9 +420,10 @@ Public Class ClsForbiddenWords
         If DvwForbiddenWords.Count = 0 Then
             GetDefaulValues()
 
-            AddNew()
+            FetchFirst = AddNew()
+            If FetchFirst Then ResetList()
         Else
-            Fetch(New Guid(CStr(DvwForbiddenWords.Item(0)("ForbiddenWordID"))))
+            FetchFirst = Fetch(New Guid(DvwForbiddenWords.Item(0)("ForbiddenWordID").ToString()))
         End If
     End Function
 
