@@ -379,10 +379,11 @@ Public Class ClsGroupToClouds
 			' With no rows, a record is inserted from the current property values, since
 			' GetDefaulValues sets nothing.
 			GetDefaulValues()
-			AddNew()
+			FetchFirst = AddNew()
 		Else
 			' The key of the first row is read as a string and turned back into a Guid.
-			Fetch(New System.Guid(CStr(DvwGroupToClouds(0)("CloudToGroupID"))))
+			Dim gc As New System.ComponentModel.GuidConverter
+			FetchFirst = Fetch(New System.Guid(gc.ConvertToString(DvwGroupToClouds(0)("CloudToGroupID"))))
 		End If
 	End Function
 
