@@ -379,10 +379,10 @@ Public Class ClsGroupToFavorites
 			' With no rows, a record is inserted from the current property values, since
 			' GetDefaulValues sets nothing.
 			GetDefaulValues()
-			AddNew()
+			FetchFirst = AddNew()
 		Else
 			' The key of the first row is read as a string and turned back into a Guid.
-			Fetch(New System.Guid(CStr(DvwGroupToFavorites(0)("FavoriteToGroupID"))))
+			FetchFirst = Fetch(New System.Guid(DvwGroupToFavorites(0)("FavoriteToGroupID").ToString()))
 		End If
 	End Function
 
