@@ -331,9 +331,9 @@ Public Class ClsGroupToForBiddenWords
     Public Function FetchFirst() As Boolean
         If DvwGroupToForBiddenWords.Count = 0 Then
             GetDefaulValues()
-            AddNew()
+            Return AddNew()
         Else
-            Fetch(New Guid(CStr(DvwGroupToForBiddenWords(0)("GroupToForBiddenWordsID"))))
+            Return Fetch(New Guid(DvwGroupToForBiddenWords(0)("GroupToForBiddenWordsID").ToString()))
         End If
     End Function
     Public Sub GetDefaulValues()
