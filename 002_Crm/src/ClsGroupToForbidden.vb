@@ -334,9 +334,9 @@ Public Class ClsGroupToForbidden
     Public Function FetchFirst() As Boolean
         If DvwGroupToForbidden.Count = 0 Then
             GetDefaulValues()
-            AddNew()
+            Return AddNew()
         Else
-            Fetch(New Guid(CStr(DvwGroupToForbidden(0)("ForbiddenToGroupID"))))
+            Return Fetch(New Guid(DvwGroupToForbidden(0)("ForbiddenToGroupID").ToString()))
         End If
     End Function
     Public Sub GetDefaulValues()
