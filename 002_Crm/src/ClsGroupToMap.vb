@@ -317,9 +317,9 @@ Public Class ClsGroupToMap
     Public Function FetchFirst() As Boolean
         If Me.DvwGroupToMap.Count = 0 Then
             GetDefaulValues()
-            AddNew()
+            FetchFirst = AddNew()
         Else
-            Fetch(New Guid(CStr(Me.DvwGroupToMap(0)("MapToGroupID"))))
+            FetchFirst = Fetch(New Guid(Me.DvwGroupToMap(0)("MapToGroupID").ToString()))
         End If
     End Function
     Sub GetDefaulValues()
