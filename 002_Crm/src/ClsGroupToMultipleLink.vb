@@ -317,9 +317,10 @@ Public Class ClsGroupToMultipleLink
     Public Function FetchFirst() As Boolean
         If Me.DvwGroupToMultipleLink.Count = 0 Then
             GetDefaulValues()
-            AddNew()
+            FetchFirst = AddNew()
+            GlDataView = Nothing
         Else
-            Fetch(New Guid(CStr(Me.DvwGroupToMultipleLink(0)("MultipleLinkToGroupID"))))
+            FetchFirst = Fetch(New Guid(Me.DvwGroupToMultipleLink(0)("MultipleLinkToGroupID").ToString()))
         End If
     End Function
     Sub GetDefaulValues()
