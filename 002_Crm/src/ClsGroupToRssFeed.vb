@@ -385,10 +385,10 @@ Public Class ClsGroupToRssFeed
         ' empty, a new row is inserted from the current field values.
         If (DvwGroupToRssFeed.Count = 0) Then
             GetDefaulValues()
-            AddNew()
+            Return AddNew()
         Else
             ' The key is read as text and parsed, so the column must print as a valid Guid.
-            Fetch(New System.Guid(CStr(DvwGroupToRssFeed.Item(0)("RssFeedToGroupID"))))
+            Return Fetch(New System.Guid(DvwGroupToRssFeed.Item(0)("RssFeedToGroupID").ToString()))
         End If
 
     End Function
