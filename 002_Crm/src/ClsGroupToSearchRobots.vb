@@ -385,10 +385,10 @@ Public Class ClsGroupToSearchRobots
         ' empty, a new row is inserted from the current field values.
         If (DvwGroupToSearchRobots.Count = 0) Then
             GetDefaulValues()
-            AddNew()
+            Return AddNew()
         Else
             ' The key is read as text and parsed, so the column must print as a valid Guid.
-            Fetch(New System.Guid(CStr(DvwGroupToSearchRobots.Item(0)("SearchRobotToGroupID"))))
+            Return Fetch(New System.Guid(DvwGroupToSearchRobots.Item(0)("SearchRobotToGroupID").ToString()))
         End If
 
     End Function
