@@ -327,9 +327,10 @@ Public Class ClsGroupToWindowsProgram
            ' Fetch the first record in the data view
            If DvwGroupToWindowsProgram.Count = 0 Then
                GetDefaulValues()
-               AddNew()
+               FetchFirst = AddNew()
            Else
-               Fetch(New Guid(CStr(DvwGroupToWindowsProgram.Item(0)("WindowsProgramToGroupID"))))
+               Dim gc As New System.ComponentModel.GuidConverter
+               FetchFirst = Fetch(New Guid(gc.ConvertToString(DvwGroupToWindowsProgram.Item(0)("WindowsProgramToGroupID"))))
            End If
        End Function
 
