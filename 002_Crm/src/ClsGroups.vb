@@ -427,9 +427,11 @@ Public Class ClsGroups
         ' row of the cached list is loaded.
         If DvwGroups.Count = 0 Then
             GetDefaulValues()
-            AddNew()
+            Dim Added As Boolean = AddNew()
+            ResetList()
+            Return Added
         Else
-            Fetch(New Guid(CStr(DvwGroups(0)("GroupID"))))
+            Return Fetch(New Guid(Convert.ToString(DvwGroups(0)("GroupID"))))
         End If
     End Function
     Public Sub GetDefaulValues()
@@ -550,13 +552,13 @@ Public Class ClsGroups
         ' are skipped, which prevents duplicates.
         NoNewGuid = True
         For I As Integer = 0 To Dvw.Count - 1
-            GroupID = New Guid(CStr(Dvw(I)("GroupID")))
+            GroupID = New Guid(Convert.ToString(Dvw(I)("GroupID")))
             If Not Fetch(GroupID) Then
                 ' Fetch has already cleared the fields, so a column missing from the source view,
                 ' or holding DBNull, gets "" or False rather than the previous row's value.
                 If FieldExist("GroupID", Dvw) Then
                     If Not IsDBNull(Dvw(I)("GroupID")) Then
-                        GroupID = New Guid(CStr(Dvw(I)("GroupID")))
+                        GroupID = New Guid(Convert.ToString(Dvw(I)("GroupID")))
                     End If
                 End If
                 If FieldExist("GroupName", Dvw) Then
