@@ -616,9 +616,9 @@ End Property
     Public Function FetchFirst() As Boolean
         If DvwMap.Count = 0 Then
             GetDefaulValues()
-            AddNew()
+            Return AddNew()
         Else
-            Fetch(New Guid(CType(DvwMap(0)("MapID"), String)))
+            Return Fetch(New Guid(Convert.ToString(DvwMap(0)("MapID"))))
         End If
     End Function
 
