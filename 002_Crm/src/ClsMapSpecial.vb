@@ -334,9 +334,10 @@ Public Class ClsMapSpecial
 		' folder.
 		If DvwMapSpecial.Count = 0 Then
 			GetDefaulValues()
-			AddNew()
+			FetchFirst = AddNew()
+			ResetList()
 		Else
-			Fetch(CInt(DvwMapSpecial(0)("MapSpecialID")))
+			FetchFirst = Fetch(CInt(DvwMapSpecial(0)("MapSpecialID")))
 		End If
 
 	End Function
