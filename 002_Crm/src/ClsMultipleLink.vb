@@ -456,9 +456,9 @@ Public Class ClsMultipleLink
 		' cached list is loaded, in whatever sort that list currently has.
 		If DvwMultipleLink.Count = 0 Then
 			GetDefaulValues()
-			AddNew()
+			Return AddNew()
 		Else
-			Fetch(New Guid(CType(DvwMultipleLink(0).Item("MutipleLinkID"), String)))
+			Return Fetch(New Guid(Convert.ToString(DvwMultipleLink(0).Item("MutipleLinkID"))))
 		End If
 	End Function
 	Public Sub GetDefaulValues()
