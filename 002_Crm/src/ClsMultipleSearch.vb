@@ -514,9 +514,9 @@ Public Class ClsMultipleSearch
     Public Function FetchFirst() As Boolean
         If DvwMultipleSearch.Count = 0 Then
             GetDefaulValues()
-            AddNew()
+            FetchFirst = AddNew()
         Else
-            Fetch(New Guid(CStr(DvwMultipleSearch(0)("MultipeSearchID"))))
+            FetchFirst = Fetch(New Guid(DvwMultipleSearch(0)("MultipeSearchID").ToString()))
         End If
 
     End Function
