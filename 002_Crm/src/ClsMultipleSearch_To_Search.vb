@@ -402,9 +402,9 @@ Public Class ClsMultipleSearch_To_Search
     Public Function FetchFirst() As Boolean
         If DvwMultipleSearch_To_Search.Count = 0 Then
             GetDefaulValues()
-            AddNew()
+            Return AddNew()
         Else
-            Fetch(New Guid(CStr(DvwMultipleSearch_To_Search(0)("MultipleSearch_To_SearchID"))))
+            Return Fetch(New Guid(DvwMultipleSearch_To_Search(0)("MultipleSearch_To_SearchID").ToString()))
         End If
     End Function
 
@@ -485,23 +485,23 @@ Public Class ClsMultipleSearch_To_Search
         For I As Integer = 0 To Dvw.Count - 1 Step 1
             ' Every source row must have a non-null ID readable as a Guid, because it is read here
             ' before any column check.
-            MultipleSearch_To_SearchID = New Guid(CStr(Dvw(I)("MultipleSearch_To_SearchID")))
+            MultipleSearch_To_SearchID = New Guid(Dvw(I)("MultipleSearch_To_SearchID").ToString())
             ' Fetch clears the object on each pass, so columns that are absent or null in one row
             ' do not carry over from the previous row.
             If Not Fetch(MultipleSearch_To_SearchID) Then
                 If FieldExist("MultipleSearch_To_SearchID", Dvw) Then
                     If Not IsDBNull(Dvw(I)("MultipleSearch_To_SearchID")) Then
-                        MultipleSearch_To_SearchID = New Guid(CStr(Dvw(I)("MultipleSearch_To_SearchID")))
+                        MultipleSearch_To_SearchID = New Guid(Dvw(I)("MultipleSearch_To_SearchID").ToString())
                     End If
                 End If
                 If FieldExist("SearchID", Dvw) Then
                     If Not IsDBNull(Dvw(I)("SearchID")) Then
-                        SearchID = New Guid(CStr(Dvw(I)("SearchID")))
+                        SearchID = New Guid(Dvw(I)("SearchID").ToString())
                     End If
                 End If
                 If FieldExist("MultipeSearchID", Dvw) Then
                     If Not IsDBNull(Dvw(I)("MultipeSearchID")) Then
-                        MultipeSearchID = New Guid(CStr(Dvw(I)("MultipeSearchID")))
+                        MultipeSearchID = New Guid(Dvw(I)("MultipeSearchID").ToString())
                     End If
                 End If
                 If FieldExist("Sequence", Dvw) Then
