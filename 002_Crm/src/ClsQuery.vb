@@ -343,10 +343,10 @@ Public Class ClsQuery
            ' row of the cached list is loaded.
            If DvwQuery.Count = 0 Then
                  GetDefaulValues()
-                 AddNew()
+                 Return AddNew()
 
            Else
-                 Fetch(CInt(DvwQuery(0)("QueryID")))
+                 Return Fetch(CInt(DvwQuery(0)("QueryID")))
            End If
     End Function
 
