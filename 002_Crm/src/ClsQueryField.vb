@@ -256,10 +256,12 @@ Public Class ClsQueryField
             sqlcommand.ExecuteNonQuery()
 
             AddNew = True
-            ' The new row's id is read back as the highest QeryFieldID after the insert. For
+            ' The new row's id is read back on the same connection right after the insert. For
             ' example, with ids 3 and 7 present and the new row stored as 8, QeryFieldID becomes
             ' 8.
-            QeryFieldID = GetNewId()
+            sqlcommand.Parameters.Clear()
+            sqlcommand.CommandText = "Select @@IDENTITY"
+            QeryFieldID = Convert.ToInt64(sqlcommand.ExecuteScalar())
 
         Catch ex As OleDbException
             ErrMsg = ex.Message
@@ -550,9 +552,9 @@ Public Class ClsQueryField
     Public Function FetchFirst() As Boolean
         If DvwQueryField.Count = 0 Then
             GetDefaulValues()
-            AddNew()
+            FetchFirst = AddNew()
         Else
-            Fetch(CInt(DvwQueryField.Item(0).Item("QeryFieldID")))
+            FetchFirst = Fetch(CInt(DvwQueryField.Item(0).Item("QeryFieldID")))
         End If
     End Function
     Public Sub GetDefaulValues()

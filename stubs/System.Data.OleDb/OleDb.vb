@@ -159,6 +159,22 @@ Public Class OleDbCommand
     End Function
 
     ''' <summary>
+    ''' The first column of the first row, Nothing when there is no row.
+    ''' </summary>
+    Public Function ExecuteScalar() As Object
+        If Connection Is Nothing OrElse Connection.State <> ConnectionState.Open Then
+            Throw New InvalidOperationException("ExecuteScalar requires an open and available Connection.")
+        End If
+        Try
+            Using Cmd = Build()
+                Return Cmd.ExecuteScalar()
+            End Using
+        Catch ex As SqliteException
+            Throw New OleDbException(ex.Message, ex)
+        End Try
+    End Function
+
+    ''' <summary>
     ''' The translated SQL with the parameters bound by position: the n-th placeholder takes the
     ''' n-th parameter, whatever their names.
     ''' </summary>
@@ -208,8 +224,8 @@ End Class
 
 ''' <summary>
 ''' The Jet SQL forms the program writes, put into SQLite's: Select Top N, Delete *, {guid {...}},
-''' True/False, #date#, ALTER TABLE ... ADD COLUMN with Bit, TEXT(n) or Number, and @name
-''' placeholders. Brackets, joins in parentheses, Like and unions SQLite reads as they are.
+''' True/False, #date#, ALTER TABLE ... ADD COLUMN with Bit, TEXT(n) or Number, @@IDENTITY and
+''' @name placeholders. Brackets, joins in parentheses, Like and unions SQLite reads as they are.
 ''' </summary>
 Friend Module JetSql
     Private ReadOnly AlterColumn As New Regex("^\s*ALTER\s+TABLE\s+(\S+)\s+ADD\s+COLUMN\s+(\S+)\s+(\w+)\s*(\(\s*\d+\s*\))?\s*$", RegexOptions.IgnoreCase)
@@ -269,6 +285,9 @@ Friend Module JetSql
                 Dim j = Sql.IndexOf("#"c, i + 1)
                 Out.Append("'" & DateText(Date.Parse(Sql.Substring(i + 1, j - i - 1), CultureInfo.CurrentCulture)) & "'")
                 i = j + 1
+            ElseIf String.Compare(Sql, i, "@@IDENTITY", 0, 10, StringComparison.OrdinalIgnoreCase) = 0 Then
+                Out.Append("last_insert_rowid()")
+                i += 10
             ElseIf c = "@"c OrElse c = "?"c Then
                 Dim j = i + 1
                 While j < Sql.Length AndAlso (Char.IsLetterOrDigit(Sql(j)) OrElse Sql(j) = "_"c)
