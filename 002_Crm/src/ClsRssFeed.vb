@@ -709,9 +709,9 @@ Public Class ClsRssFeed
     Public Function FetchFirst() As Boolean
         If DvwRssFeed.Count = 0 Then
             GetDefaulValues()
-            AddNew()
+            Return AddNew()
         Else
-            Fetch(New Guid(CStr(DvwRssFeed.Item(0).Item("RssFeedID"))))
+            Return Fetch(New Guid(DvwRssFeed.Item(0).Item("RssFeedID").ToString()))
         End If
 
     End Function
