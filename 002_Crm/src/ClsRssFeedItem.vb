@@ -759,15 +759,14 @@ Public Class ClsRssFeedItem
 
 	''' <summary>
 	''' With no rows, this inserts a record built from the cleared defaults; otherwise it loads the
-	''' first row of the cached list. No Return value is set, so the result is always False. Callers
-	''' need to check the loaded fields or the ID instead.
+	''' first row of the cached list. The result is that of the insert or the load.
 	''' </summary>
 	Public Function FetchFirst() As Boolean
 		If DvwRssFeedItem.Count = 0 Then
 			GetDefaulValues()
-			AddNew()
+			Return AddNew()
 		Else
-			Fetch(CType(DvwRssFeedItem(0)("RssFeedItemID"), Integer))
+			Return Fetch(CType(DvwRssFeedItem(0)("RssFeedItemID"), Integer))
 		End If
 	End Function
 
