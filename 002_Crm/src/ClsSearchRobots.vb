@@ -1011,13 +1011,13 @@ Public Class ClsSearchRobots
 
             GetDefaulValues()
 
-            AddNew()
+            Return AddNew()
 
         Else
 
             ' Which row is first depends on the current sort of the cached view, which
             ' GetNewSequence may have set to Sequence.
-            Fetch(New Guid(CStr(DvwSearchRobots.Item(0)("SearchRobotsID"))))
+            Return Fetch(New Guid(DvwSearchRobots.Item(0)("SearchRobotsID").ToString()))
 
         End If
 
