@@ -307,9 +307,9 @@ Public Class ClsTypeLink
     Public Function FetchFirst() As Boolean
         If DvwTypeLink.Count = 0 Then
             GetDefaulValues()
-            AddNew()
+            Return AddNew()
         Else
-            Fetch(CInt(DvwTypeLink(0)("TypeLinkId")))
+            Return Fetch(CInt(DvwTypeLink(0)("TypeLinkId")))
         End If
     End Function
 
