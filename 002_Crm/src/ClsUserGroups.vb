@@ -536,11 +536,11 @@ Public Class ClsUserGroups
 
         If DvwUserGroups.Count = 0 Then
             GetDefaulValues()
-            AddNew()
+            Return AddNew()
         Else
             ' The id goes through ToString so the Guid constructor gets text, whatever type the
             ' column holds.
-            Fetch(New Guid(DvwUserGroups.Item(0)("UserGroupID").ToString()))
+            Return Fetch(New Guid(DvwUserGroups.Item(0)("UserGroupID").ToString()))
         End If
 
 
