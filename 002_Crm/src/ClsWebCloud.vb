@@ -126,7 +126,7 @@ Public Class ClsWebCloud
             If clsMessageBox.MessageBoxYesNo("You have already a contact with this name: " & Me.Title & ". Do you want to overwrite this contact?.", "Import Details") = True Then
                 Contacts.Fetch(Tmp.Item(0).Item("ContactId"))
                 Contacts.Name = Me.Title
-                Contacts.Description = Me.Description
+                Contacts.Description = Me.DescriptionRoot
                 Contacts.ViewWebCloud = Me.ViewTextToNumber(Me.View)
                 Contacts.Startpage = Me.StartPage
                 Contacts.CloudWebSite = Me.UrlCloudWebSite
@@ -150,7 +150,7 @@ Public Class ClsWebCloud
         If Justadd = True Then
 
             Contacts.Name = Me.Title
-            Contacts.Description = Me.Description
+            Contacts.Description = Me.DescriptionRoot
             Contacts.ViewWebCloud = Me.ViewTextToNumber(Me.View)
             Contacts.Startpage = Me.StartPage
             Contacts.CloudWebSite = Me.UrlCloudWebSite
@@ -235,6 +235,7 @@ Public Class ClsWebCloud
         Contacts.Fetch(GDContactID)
         Title = Contacts.Name
         Description = Contacts.Description
+        DescriptionRoot = Contacts.Description
         If Contacts.Startpage = "" Then
             StartPage = "HTTP://WWW.WEBCLOUD.EXAMPLE/cwdefault.html"
         Else
