@@ -747,9 +747,9 @@ Public Class ClsWindowsProgram
 	Public Function FetchFirst() As Boolean
 		If DvwWindowsProgram.Count = 0 Then
 			GetDefaulValues()
-			AddNew()
+			Return AddNew()
 		Else
-			Fetch(New System.Guid(CStr(DvwWindowsProgram(0)("WindowProgramID"))))
+			Return Fetch(New System.Guid(Convert.ToString(DvwWindowsProgram(0)("WindowProgramID"))))
 		End If
 	End Function
 
@@ -826,16 +826,10 @@ Public Class ClsWindowsProgram
 
 			OpenConnection()
 
-			If GlDataView.Count = 0 Then
-				Return 1
-			Else
-				' This sort stays on the cached view, so DvwWindowsProgram returns rows in
-				' Sequence order afterwards.
-				GlDataView.Sort = "Sequence"
-				Dim MaxValue As Long = Convert.ToInt64(GlDataView(GlDataView.Count - 1)("Sequence"))
-				MaxValue = MaxValue + 1
-				Return MaxValue
-			End If
+			' This sort stays on the cached view, so DvwWindowsProgram returns rows in
+			' Sequence order afterwards. The highest Sequence is read from the whole table.
+			GlDataView.Sort = "Sequence"
+			Return NewSequence("WindowsProgram")
 		Catch ex As Exception
 			MsgBox(ex.Message)
 		End Try
@@ -909,6 +903,7 @@ Public Class ClsWindowsProgram
 	Public Function ImportDataView(ByVal Dvw As DataView) As Object
 		'---------------------------------------------
 		Me.NoNewGuid = True
+		Try
 		Dim X As Integer
 		For X = 0 To Dvw.Count - 1
 			WindowProgramID = New System.Guid(CStr(Dvw(X)("WindowProgramID")))
@@ -999,7 +994,9 @@ Public Class ClsWindowsProgram
 				AddNew()
 			End If
 		Next
+		Finally
 		Me.NoNewGuid = False
+		End Try
 	End Function
 
 	''' <summary>
