@@ -29,6 +29,10 @@ Public Class CriteriaWhere
             PostNoter = "}}"
         End If
 
+        ' Quotes inside the value are doubled so it stays one SQL literal.
+        Dim SqlValue As String = Fieldvalue
+        If SqlValue IsNot Nothing Then SqlValue = SqlValue.Replace("'", "''")
+
         Select Case WhereType
             Case EWhereType.Simple
                 If FieldType = EFieldType.String Then
@@ -43,7 +47,7 @@ Public Class CriteriaWhere
                         StringSql = StringSql & " <> "
                 End Select
 
-                StringSql = StringSql & PreNoter & Fieldvalue & PostNoter
+                StringSql = StringSql & PreNoter & SqlValue & PostNoter
 
             Case EWhereType.InWhere
                 ' EveryThingExceptThis turns the membership test into Not In.
@@ -55,7 +59,7 @@ Public Class CriteriaWhere
 
                 StringSql = StringSql & "  Select " & FieldName & _
                             " From " & In_Table & _
-                            " Where " & FieldNameWhere & " = " & PreNoter & Fieldvalue & PostNoter & ")"
+                            " Where " & FieldNameWhere & " = " & PreNoter & SqlValue & PostNoter & ")"
 
 
             ' This emits text only when EveryThingExceptThis is set, and otherwise adds just
