@@ -295,8 +295,9 @@ Partial Public Class CtrlContactsDetail
         ' Only administrators may open the group editor; everyone else gets a message.
         If user.Administrator Then
             Dim GroupSr As New ScrGroupsGrid2
+            Dim group As Guid = Contacts.GroupId
             If CmbGroupId.SelectedValue <> "" Then
-                Dim group = New Guid(CmbGroupId.SelectedValue)
+                group = New Guid(CmbGroupId.SelectedValue)
             End If
 
             GroupSr.Owner = Window.GetWindow(Me)
@@ -304,7 +305,7 @@ Partial Public Class CtrlContactsDetail
             ' The group list is reloaded after the dialog closes so groups added there become
             ' selectable.
             Dim NewendGroup As New Crm.ClsGroups
-            CmbGroupId.Init(NewendGroup.DvwGroups, "GroupName", "GroupID", Contacts.GroupId)
+            CmbGroupId.Init(NewendGroup.DvwGroups, "GroupName", "GroupID", group)
         Else
             NorviTia.clsMessageBox.MessageBoxOK("You don't have the user rights to add new categories", "No User Rights", Window.GetWindow(Me))
         End If
