@@ -114,6 +114,8 @@ Class CtrlContactsSelection
         ' Name.
         dvw.Sort = "Sequence"
         LstContacts.DataContext = dvw
+        Dim wasLoading As Boolean = _IsLoading
+        _IsLoading = True
         GrpItems.Items.Clear()
         groups = contacts.GetGroupName
         ' The group filter is shown only when there are at least two groups. With one group or
@@ -129,6 +131,7 @@ Class CtrlContactsSelection
         Else
             GrpItems.Visibility = Windows.Visibility.Collapsed
         End If
+        _IsLoading = wasLoading
         setview(viewLayout.Alfabet)
     End Function
     Sub setFocusText()
@@ -415,6 +418,7 @@ Class CtrlContactsSelection
     ''' Raises ClickItem directly, so ContactID and ReturnOk are not updated for icon clicks.
     ''' </summary>
     Sub stpClicl(ByVal T As Guid)
+        blockGuid = T
         RaiseEvent ClickItem(T)
     End Sub
 #End Region
