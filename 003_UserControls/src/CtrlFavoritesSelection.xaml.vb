@@ -132,6 +132,8 @@ Partial Public Class CtrlFavoritesSelection
 
     Public Function loadAlfabet()
         blockGuid = Guid.Empty
+        Dim wasLoading As Boolean = _IsLoading
+        _IsLoading = True
 
         dvw = favorites.GetListFavorites(ExtraFilter)
 
@@ -155,6 +157,7 @@ Partial Public Class CtrlFavoritesSelection
         End If
 
         setview(viewLayout.Alfabet)
+        _IsLoading = wasLoading
     End Function
     ''' <summary>
     ''' Administrators may edit anything. Other users may edit only private items they own.
@@ -329,7 +332,7 @@ Partial Public Class CtrlFavoritesSelection
         If _IsLoading = True Then Exit Sub
 
         If GrpItems.SelectedIndex = 0 Then
-            dvw = favorites.GetListFavorites("")
+            dvw = favorites.GetListFavorites(ExtraFilter)
 
             Me.dvw.Sort = "Name"
             LstFavorites.DataContext = dvw
@@ -337,7 +340,7 @@ Partial Public Class CtrlFavoritesSelection
         Else
             ' Index 0 is the "Everything" entry, so any other index is a group name. It is quoted
             ' and escaped the same way as the search text.
-            dvw = favorites.GetListFavorites(" GroupName = '" & Replace(Convert.ToString(GrpItems.SelectedItem), "'", "''") & "'")
+            dvw = favorites.GetListFavorites(" GroupName = '" & Replace(Convert.ToString(GrpItems.SelectedItem), "'", "''") & "'" & If(ExtraFilter = "", "", " and " & ExtraFilter))
             Me.dvw.Sort = "Name"
             LstFavorites.DataContext = dvw
         End If
@@ -615,6 +618,7 @@ Partial Public Class CtrlFavoritesSelection
 
 
     Public Sub stpClicl(ByVal T As Guid)
+        blockGuid = T
         RaiseEvent ClickItem(T)
 
     End Sub
