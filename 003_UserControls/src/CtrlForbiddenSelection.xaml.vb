@@ -150,7 +150,7 @@ Partial Public Class CtrlForbiddenSelection
 
     Private Sub SearchAlfabet_AlfabeticClick() Handles SearchAlfabet.AlfabeticClick
         _IsLoading = True
-        dvw = forbidden.GetListForbidden("")
+        dvw = forbidden.GetListForbidden(ExtraFilter)
         dvw.Sort = "Name"
 
         LstForbidden.DataContext = dvw
