@@ -144,8 +144,8 @@ Partial Public Class CtrlForbiddenWordsSelection
     End Sub
     Private Sub SearchAlfabet_AlfabeticClick() Handles SearchAlfabet.AlfabeticClick
         _IsLoading = True
-        ' Loads with an empty filter, so ExtraFilter does not apply after a letter click.
-        dvw = forbiddenwords.GetListForbiddenWords("")
+        ' Loads with ExtraFilter only, so a letter click keeps the configured filter.
+        dvw = forbiddenwords.GetListForbiddenWords(ExtraFilter)
         dvw.Sort = "Word"
         LstForbiddenWords.DataContext = dvw
         _IsLoading = False
