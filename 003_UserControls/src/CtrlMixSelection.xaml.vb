@@ -124,7 +124,7 @@ Public Class CtrlMixSelection
                 GrpItems.Items.Add(dvg(i)("GroupName"))
             Next i
             ' Outside Load this raises GrpItems_SelectionChanged. That handler reloads the list
-            ' with an empty filter, sorted by name, in place of the view loaded above.
+            ' with ExtraFilter, sorted by name, in place of the view loaded above.
             GrpItems.SelectedIndex = 0
             GrpItems.Visibility = Windows.Visibility.Visible
         Else
@@ -266,13 +266,13 @@ Public Class CtrlMixSelection
     Private Sub GrpItems_SelectionChanged(ByVal sender As Object, ByVal e As System.Windows.Controls.SelectionChangedEventArgs) Handles GrpItems.SelectionChanged
         If Not _IsLoading Then
             If GrpItems.SelectedIndex = 0 Then
-                dvw = mix.GetListMix("")
+                dvw = mix.GetListMix(ExtraFilter)
                 dvw.Sort = "Name"
                 LstMix.DataContext = dvw
             Else
                 ' The group name is quoted with its single quotes doubled, the same way as the
                 ' search text.
-                dvw = mix.GetListMix(" GroupName = '" & Replace(Convert.ToString(GrpItems.SelectedItem), "'", "''") & "'")
+                dvw = mix.GetListMix(" GroupName = '" & Replace(Convert.ToString(GrpItems.SelectedItem), "'", "''") & "'" & If(ExtraFilter <> "", " and " & ExtraFilter, ""))
                 dvw.Sort = "Name"
                 LstMix.DataContext = dvw
             End If
@@ -451,6 +451,7 @@ Public Class CtrlMixSelection
         End If
     End Sub
     Public Sub stpClicl(ByVal T As Guid)
+        blockGuid = T
         RaiseEvent ClickItem(T)
     End Sub
 
