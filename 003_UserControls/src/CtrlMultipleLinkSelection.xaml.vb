@@ -121,7 +121,10 @@ Partial Public Class CtrlMultipleLinkSelection
             Next
             ' Unless _IsLoading is set, changing the index here runs GrpItems_SelectionChanged,
             ' which loads the list a second time.
+            Dim wasLoading As Boolean = _IsLoading
+            _IsLoading = True
             GrpItems.SelectedIndex = 0
+            _IsLoading = wasLoading
             GrpItems.Visibility = Windows.Visibility.Visible
         Else
             GrpItems.Visibility = Windows.Visibility.Collapsed
@@ -264,11 +267,15 @@ Partial Public Class CtrlMultipleLinkSelection
         If _IsLoading = False Then
             ' Index 0 is the "Everything" entry added in loadAlfabet.
             If GrpItems.SelectedIndex = 0 Then
-                dvw = multiplelink.GetListMultipleLink("")
+                dvw = multiplelink.GetListMultipleLink(ExtraFilter)
                 dvw.Sort = "Name"
                 LstMultipleLink.DataContext = dvw
             Else
-                dvw = multiplelink.GetListMultipleLink(" GroupName = '" & Replace(Convert.ToString(GrpItems.SelectedItem), "'", "''") & "'")
+                Dim grpFilter As String = " GroupName = '" & Replace(Convert.ToString(GrpItems.SelectedItem), "'", "''") & "'"
+                If ExtraFilter <> "" Then
+                    grpFilter = grpFilter & " and " & ExtraFilter
+                End If
+                dvw = multiplelink.GetListMultipleLink(grpFilter)
                 dvw.Sort = "Name"
                 LstMultipleLink.DataContext = dvw
             End If
