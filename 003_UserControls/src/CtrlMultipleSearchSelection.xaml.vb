@@ -155,6 +155,8 @@ Public Class CtrlMultipleSearchSelection
         ' click reorder by Name.
         dvw.Sort = "Sequence"
         LstMultipleSearch.DataContext = dvw
+        Dim wasLoading As Boolean = _IsLoading
+        _IsLoading = True
         GrpItems.Items.Clear()
 
         Dim DtvGroups As DataView = multiplesearch.GetGroupName()
@@ -173,6 +175,7 @@ Public Class CtrlMultipleSearchSelection
         Else
             GrpItems.Visibility = Windows.Visibility.Collapsed
         End If
+        _IsLoading = wasLoading
         setview(viewLayout.Alfabet)
 
     End Function
@@ -284,7 +287,7 @@ Public Class CtrlMultipleSearchSelection
         End If
         ' Resets the combo to "Everything" under _IsLoading, so GrpItems_SelectionChanged does not
         ' load the list a second time.
-        dvw = multiplesearch.GetListMultipleSearch("")
+        dvw = multiplesearch.GetListMultipleSearch(ExtraFilter)
         dvw.Sort = "Name"
         LstMultipleSearch.DataContext = dvw
         _IsLoading = False
@@ -319,11 +322,11 @@ Public Class CtrlMultipleSearchSelection
             ' Index 0 is the "Everything" entry added first in loadAlfabet; every other index is a
             ' group name.
             If GrpItems.SelectedIndex = 0 Then ' everything
-                dvw = multiplesearch.GetListMultipleSearch("")
+                dvw = multiplesearch.GetListMultipleSearch(ExtraFilter)
                 dvw.Sort = "Name"
                 LstMultipleSearch.DataContext = dvw
             Else
-                dvw = multiplesearch.GetListMultipleSearch(" GroupName = '" & Replace(Convert.ToString(GrpItems.SelectedItem), "'", "''") & "'")
+                dvw = multiplesearch.GetListMultipleSearch(" GroupName = '" & Replace(Convert.ToString(GrpItems.SelectedItem), "'", "''") & "'" & If(ExtraFilter <> "", " and " & ExtraFilter, ""))
                 dvw.Sort = "Name"
                 LstMultipleSearch.DataContext = dvw
             End If
@@ -502,6 +505,7 @@ Public Class CtrlMultipleSearchSelection
     End Sub
 
     Public Sub stpClicl(ByVal T As Guid)
+        blockGuid = T
         RaiseEvent ClickItem(T)
     End Sub
 
