@@ -142,7 +142,7 @@ Partial Public Class CtrlPageSpecialSelection
     End Sub
     Private Sub SearchAlfabet_AlfabeticClick() Handles SearchAlfabet.AlfabeticClick
         _IsLoading = True
-        dvw = pagespecial.GetListPageSpecial("")
+        dvw = pagespecial.GetListPageSpecial(ExtraFilter)
         dvw.Sort = "Name"
         LstPageSpecial.DataContext = dvw
         _IsLoading = False
