@@ -111,8 +111,8 @@ Partial Public Class CtrlPsWdsSelection
 
     Private Sub SearchAlfabet_AlfabeticClick() Handles SearchAlfabet.AlfabeticClick
         _IsLoading = True
-        ' Unlike Load and the typed search, this ignores ExtraFilter and lists every entry.
-        dvw = pswds.GetListPsWds("")
+        ' Like Load and the typed search, this applies ExtraFilter.
+        dvw = pswds.GetListPsWds(ExtraFilter)
         dvw.Sort = "PassWordName"
 
         lstPsWds.DataContext = dvw
