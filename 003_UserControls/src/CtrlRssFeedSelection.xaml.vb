@@ -284,7 +284,7 @@ Partial Public Class CtrlRssFeedSelection
         If GrpItems.Items.Count > 0 Then
             GrpItems.SelectedIndex = 0
         End If
-        dvw = rssfeed.GetListRssFeed("")
+        dvw = rssfeed.GetListRssFeed(ExtraFilter)
         dvw.Sort = "Name"
         LstRssFeed.DataContext = dvw
         _IsLoading = False
@@ -314,13 +314,15 @@ Partial Public Class CtrlRssFeedSelection
         ' this does not fire a second reload.
         If _IsLoading = True = False Then
             If GrpItems.SelectedIndex = 0 Then
-                dvw = rssfeed.GetListRssFeed("")
+                dvw = rssfeed.GetListRssFeed(ExtraFilter)
                 dvw.Sort = "Name"
                 LstRssFeed.DataContext = dvw
             Else
                 ' "Everything" sits at index 0, so any other index is a group name from
                 ' GetGroupName, quoted the same way as in the search filter.
-                dvw = rssfeed.GetListRssFeed(" GroupName = '" & Replace(Convert.ToString(GrpItems.SelectedItem), "'", "''") & "'")
+                Dim grpFilter As String = " GroupName = '" & Replace(Convert.ToString(GrpItems.SelectedItem), "'", "''") & "'"
+                If ExtraFilter <> "" Then grpFilter = grpFilter & " and " & ExtraFilter
+                dvw = rssfeed.GetListRssFeed(grpFilter)
                 dvw.Sort = "Name"
                 LstRssFeed.DataContext = dvw
             End If
@@ -602,6 +604,7 @@ Partial Public Class CtrlRssFeedSelection
     End Sub
 
     Public Sub stpClicl(ByVal T As Guid)
+        blockGuid = T
         RaiseEvent ClickItem(T)
     End Sub
 
