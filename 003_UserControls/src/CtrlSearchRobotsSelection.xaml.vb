@@ -137,8 +137,8 @@ Partial Public Class CtrlSearchRobotsSelection
         BrdExtendedEditFooter.Visibility = Windows.Visibility.Hidden
     End Sub
     ''' <summary>
-    ''' Called from the menus and the footer without _IsLoading set, so the combo reset below also
-    ''' runs the group filter handler once.
+    ''' Called from the menus and the footer without _IsLoading set, so the combo reset below sets
+    ''' it itself to keep the group filter handler from reloading the list.
     ''' </summary>
     Function loadAlfabet()
         blockGuid = Guid.Empty
@@ -155,7 +155,10 @@ Partial Public Class CtrlSearchRobotsSelection
             For I As Integer = 0 To DVGroups.Count - 1
                 GrpItems.Items.Add(DVGroups(I).Item("GroupName"))
             Next
+            Dim wasLoading As Boolean = _IsLoading
+            _IsLoading = True
             GrpItems.SelectedIndex = 0
+            _IsLoading = wasLoading
             GrpItems.Visibility = Windows.Visibility.Visible
         Else
             GrpItems.Visibility = Windows.Visibility.Collapsed
@@ -381,9 +384,10 @@ Partial Public Class CtrlSearchRobotsSelection
     Sub UptdateItem()
         If IsItemSelected() = False Then Return
         If PossibleToDo() = False Then Return
-        ' The index is kept so the same position can be reselected after Load rebuilds the list;
-        ' outside the alphabetic view it is -1.
+        ' The index tells whether the alphabetic list had a selection, so the same robot can be
+        ' reselected after Load rebuilds the list; outside the alphabetic view it is -1.
         Dim k As Integer = LstSearchRobots.SelectedIndex
+        Dim selId As Guid = GetSearchRobotsID()
         Dim form As New ScrSearchRobotsDetail
         form.SearchRobots = searchrobots
         form.StatusUpdate(GetSearchRobotsID)
@@ -392,7 +396,15 @@ Partial Public Class CtrlSearchRobotsSelection
 
         If form.Tag = "OK" Then
             Load()
-            LstSearchRobots.SelectedIndex = k
+            LstSearchRobots.SelectedIndex = -1
+            If k <> -1 Then
+                For Each drv As DataRowView In LstSearchRobots.Items
+                    If CType(drv.Item("SearchRobotsID"), Guid) = selId Then
+                        LstSearchRobots.SelectedItem = drv
+                        Exit For
+                    End If
+                Next
+            End If
         End If
 
     End Sub
@@ -567,7 +579,7 @@ Partial Public Class CtrlSearchRobotsSelection
 
 
     Sub stpClicl(ByVal T As Guid)
-
+        blockGuid = T
         RaiseEvent ClickItem(T)
     End Sub
     ''' <summary>
