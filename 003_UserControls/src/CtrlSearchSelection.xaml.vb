@@ -166,7 +166,7 @@ Public Class CtrlSearchSelection
     End Sub
     Private Sub SearchAlfabet_AlfabeticClick() Handles SearchAlfabet.AlfabeticClick
         _IsLoading = True
-        dvw = search.GetListSearch("")
+        dvw = search.GetListSearch(ExtraFilter)
         dvw.Sort = "Name"
         LstSearch.DataContext = dvw
         _IsLoading = False
