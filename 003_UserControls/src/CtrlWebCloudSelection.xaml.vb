@@ -220,7 +220,7 @@ Public Class CtrlWebCloudSelection
         If GrpItems.Items.Count > 0 Then
             GrpItems.SelectedIndex = 0
         End If
-        dvw = webcloud.GetListWebCloud("")
+        dvw = webcloud.GetListWebCloud(ExtraFilter)
         dvw.Sort = "Name"
         Me.LstWebCloud.DataContext = dvw
         _IsLoading = False
@@ -238,13 +238,13 @@ Public Class CtrlWebCloudSelection
     Private Sub GrpItems_SelectionChanged(ByVal sender As System.Object, ByVal e As System.Windows.Controls.SelectionChangedEventArgs) Handles GrpItems.SelectionChanged
         If Not _IsLoading Then
             If GrpItems.SelectedIndex = 0 Then
-                dvw = webcloud.GetListWebCloud("")
+                dvw = webcloud.GetListWebCloud(ExtraFilter)
                 dvw.Sort = "Name"
                 Me.LstWebCloud.DataContext = dvw
             Else
                 ' Quotes are doubled for the RowFilter literal, e.g. group Client's becomes
                 ' GroupName = 'Client''s'.
-                dvw = webcloud.GetListWebCloud(" GroupName = '" & Replace(Convert.ToString(GrpItems.SelectedItem), "'", "''") & "'")
+                dvw = webcloud.GetListWebCloud(" GroupName = '" & Replace(Convert.ToString(GrpItems.SelectedItem), "'", "''") & "'" & If(ExtraFilter <> "", " and " & ExtraFilter, ""))
                 dvw.Sort = "Name"
                 Me.LstWebCloud.DataContext = dvw
             End If
@@ -433,6 +433,7 @@ Public Class CtrlWebCloudSelection
     End Sub
 
     Sub stpClicl(ByVal Gd As Guid)
+        blockGuid = Gd
         RaiseEvent ClickItem(Gd)
     End Sub
 
