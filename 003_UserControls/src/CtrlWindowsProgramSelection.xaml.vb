@@ -158,7 +158,7 @@ Public Class CtrlWindowsProgramSelection
                 GrpItems.Items.Add(dv(i).Item("GroupName"))
             Next i
             ' Outside Load, _IsLoading is False here, so this raises GrpItems_SelectionChanged,
-            ' which replaces the list just bound with an unfiltered one sorted by Name.
+            ' which replaces the list just bound with one sorted by Name and not narrowed to a group.
             GrpItems.SelectedIndex = 0
             GrpItems.Visibility = Windows.Visibility.Visible
         Else
@@ -323,7 +323,7 @@ Public Class CtrlWindowsProgramSelection
             GrpItems.SelectedIndex = 0
         End If
 
-        dvw = windowsprogram.GetListWindowsProgram("")
+        dvw = windowsprogram.GetListWindowsProgram(ExtraFilter)
         dvw.Sort = "Name"
         LstWindowsProgram.DataContext = dvw
         _IsLoading = False
@@ -358,12 +358,12 @@ Public Class CtrlWindowsProgramSelection
 
             ' Index 0 is the "Everything" entry added by loadAlfabet, so it means no group filter.
             If GrpItems.SelectedIndex = 0 Then
-                dvw = windowsprogram.GetListWindowsProgram("")
+                dvw = windowsprogram.GetListWindowsProgram(ExtraFilter)
                 dvw.Sort = "Name"
                 LstWindowsProgram.DataContext = dvw
             Else
 
-                dvw = windowsprogram.GetListWindowsProgram(" GroupName = '" & Replace(Convert.ToString(GrpItems.SelectedItem), "'", "''") & "'")
+                dvw = windowsprogram.GetListWindowsProgram(" GroupName = '" & Replace(Convert.ToString(GrpItems.SelectedItem), "'", "''") & "'" & If(ExtraFilter <> "", " and " & ExtraFilter, ""))
                 dvw.Sort = "Name"
 
                 LstWindowsProgram.DataContext = dvw
@@ -719,6 +719,7 @@ Public Class CtrlWindowsProgramSelection
     End Sub
     Public Sub stpClicl(ByVal T As Guid)
 
+        blockGuid = T
         RaiseEvent ClickItem(T)
 
     End Sub
