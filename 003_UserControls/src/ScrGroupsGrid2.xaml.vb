@@ -7,6 +7,13 @@ Partial Public Class ScrGroupsGrid2
     Private Sub Window1_Loaded(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles Window1.Loaded
     End Sub
 
+    Private Sub Window1_Closed(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Closed
+        If foo IsNot Nothing Then
+            foo.Dispose()
+            foo = Nothing
+        End If
+    End Sub
+
     Dim foo As System.Speech.Synthesis.SpeechSynthesizer
     Public Sub New()
 
