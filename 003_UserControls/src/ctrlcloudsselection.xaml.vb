@@ -164,6 +164,8 @@ Partial Public Class CtrlCloudsSelection
         LstClouds.DataContext = dvw
 
         Dim dvvGroup As DataView
+        Dim wasLoading As Boolean = _IsLoading
+        _IsLoading = True
         Me.GrpItems.Items.Clear()
         dvvGroup = clouds.GetGroupName
         ' The combo appears only with two or more groups. "Everything" sits at index 0, so group i
@@ -179,6 +181,7 @@ Partial Public Class CtrlCloudsSelection
         Else
             GrpItems.Visibility = Windows.Visibility.Hidden
         End If
+        _IsLoading = wasLoading
         setview(viewLayout.Alfabet)
     End Function
 
@@ -592,6 +595,7 @@ Partial Public Class CtrlCloudsSelection
     End Sub
     Public Sub stpClicl(ByVal T As Guid)
 
+        blockGuid = T
         RaiseEvent ClickItem(T)
 
     End Sub
