@@ -136,6 +136,8 @@ Public Class CtrlMapSelection
         ' The initial list follows Sequence order. Search and group filtering re-sort by Name.
         dvw.Sort = "Sequence"
         LstMap.DataContext = dvw
+        Dim wasLoading As Boolean = _IsLoading
+        _IsLoading = True
         GrpItems.Items.Clear()
         Dim Gr = map.GetGroupName
         ' The group combo is shown only when there are at least two groups. Entry 0 is always
@@ -151,6 +153,7 @@ Public Class CtrlMapSelection
         Else
             GrpItems.Visibility = 2
         End If
+        _IsLoading = wasLoading
         setview(viewLayout.Alfabet)
     End Function
     ''' <summary>
@@ -546,7 +549,7 @@ Public Class CtrlMapSelection
         End If
     End Sub
     Sub stpClicl(ByVal T As Guid)
-
+        blockGuid = T
         RaiseEvent ClickItem(T)
     End Sub
     ''' <summary>
