@@ -160,7 +160,7 @@ Public Class ClsFieldsSearchAction
     ''' type.
     ''' </summary>
     Public Sub FieldsChange(ByVal sender As System.Object, ByVal e As System.Windows.Controls.SelectionChangedEventArgs) Handles CmbFields.SelectionChanged
-        Dim Ischanging As Boolean
+        Static Ischanging As Boolean
         If Ischanging = True Then Return
         Ischanging = True
         For i = 0 To AllFields.Count - 1
