@@ -242,7 +242,7 @@ Public Class ClsFieldsSearchActionCollection
         If value Is Nothing OrElse Not DateTime.TryParse(value, CultureInfo.CurrentCulture, DateTimeStyles.None, parsed) OrElse value.IndexOfAny(New Char() {"#"c, "'"c}) >= 0 Then
             Throw New FormatException("Invalid date search value: " & value)
         End If
-        Return value
+        Return parsed.ToString("MM/dd/yyyy HH:mm:ss", CultureInfo.InvariantCulture)
     End Function
 
     Function IsGuid(ByVal strGuid As String)

@@ -283,7 +283,7 @@ Friend Module JetSql
                 i += m.Length
             ElseIf c = "#"c AndAlso Sql.IndexOf("#"c, i + 1) > 0 Then
                 Dim j = Sql.IndexOf("#"c, i + 1)
-                Out.Append("'" & DateText(Date.Parse(Sql.Substring(i + 1, j - i - 1), CultureInfo.CurrentCulture)) & "'")
+                Out.Append("'" & DateText(Date.Parse(Sql.Substring(i + 1, j - i - 1), CultureInfo.InvariantCulture)) & "'")
                 i = j + 1
             ElseIf String.Compare(Sql, i, "@@IDENTITY", 0, 10, StringComparison.OrdinalIgnoreCase) = 0 Then
                 Out.Append("last_insert_rowid()")
