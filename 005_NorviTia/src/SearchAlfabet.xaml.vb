@@ -127,7 +127,6 @@ Public Class SearchAlfabet
         If txtsearch.Text <> "" Then
             ' Drops the last character, so "ABC" becomes "AB".
             txtsearch.Text = Microsoft.VisualBasic.Left(txtsearch.Text, Len(txtsearch.Text) - 1)
-            eventhandler()
             setFocusText()
             ' Puts the caret at the end so typing continues after the shortened text.
             txtsearch.SelectionStart = Len(txtsearch.Text)
@@ -140,7 +139,6 @@ Public Class SearchAlfabet
         ' An empty box only gets focus back, with no clear and no event.
         If txtsearch.Text <> "" Then
             txtsearch.Text = ""
-            eventhandler()
             setFocusText()
         Else
             setFocusText()
@@ -152,7 +150,6 @@ Public Class SearchAlfabet
         btnna = sender
         ' The caption is the letter set in the constructor, so it is appended as text.
         txtsearch.Text += CStr(btnna.Content)
-        eventhandler()
     End Sub
 
     Private Sub BtnSearch_Click(sender As Object, e As RoutedEventArgs) Handles BtnSearch.Click
@@ -171,6 +168,6 @@ Public Class SearchAlfabet
     End Sub
 
     Private Sub txtsearch_TextChanged(sender As Object, e As TextChangedEventArgs) Handles txtsearch.TextChanged
-        RaiseEvent searchChanged(txtsearch.Text)
+        eventhandler()
     End Sub
 End Class
