@@ -22,7 +22,7 @@ Public Class CtrlMapDialog
             Catch ex As Exception
 
             End Try
-            fbd.SelectedPath = System.Environment.GetFolderPath(System.Environment.SpecialFolder.MyPictures)
+            If fbd.SelectedPath = "" Then fbd.SelectedPath = System.Environment.GetFolderPath(System.Environment.SpecialFolder.MyPictures)
             If fbd.ShowDialog = System.Windows.Forms.DialogResult.OK Then
                 ' Cancel or an empty selection leaves the text unchanged.
                 If fbd.SelectedPath <> String.Empty Then
