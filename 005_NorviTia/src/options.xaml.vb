@@ -64,7 +64,7 @@ Public Class options
 
     Public Property OkClick()
         Get
-            ' Only Cancel sets SelectIndex to -1, so OkClick is True after any OK.
+            ' Cancel and the title-bar close set SelectIndex to -1, so OkClick is True after any OK.
             If SelectIndex <> -1 Then
                 Return True
             End If
@@ -110,6 +110,14 @@ Public Class options
     Private Sub BtnCancel_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles BtnCancel.Click
         SelectIndex = -1
         Me.Hide()
+    End Sub
+
+    Private Sub options_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles Me.Closing
+        ' A close while still shown is a dismissal. Closing the window after OK has hidden it
+        ' keeps the chosen index.
+        If Me.IsVisible Then
+            SelectIndex = -1
+        End If
     End Sub
 End Class
 Public Class ClsOptionsDialog
