@@ -232,9 +232,9 @@ Class CtrlContactsSelection
         If GrpItems.Items.Count > 0 Then
             GrpItems.SelectedIndex = 0
         End If
-        ' Lists every contact with no filter. Neither ExtraFilter nor the group choice applies
+        ' Lists every contact that ExtraFilter lets through; the group choice does not apply
         ' here.
-        dvw = contacts.GetListContacts("")
+        dvw = contacts.GetListContacts(ExtraFilter)
         dvw.Sort = "Name"
         LstContacts.DataContext = dvw
         _IsLoading = False
@@ -257,13 +257,13 @@ Class CtrlContactsSelection
         If _IsLoading Then Exit Sub
         ' Index 0 is the "Everything" entry that loadAlfabet inserts before the group names.
         If GrpItems.SelectedIndex = 0 Then
-            dvw = contacts.GetListContacts("")
+            dvw = contacts.GetListContacts(ExtraFilter)
             dvw.Sort = "Name"
             LstContacts.DataContext = dvw
         Else
             ' Single quotes are doubled so a group name with an apostrophe stays one literal in
             ' the DataView filter. For example, O'Neil becomes 'O''Neil'.
-            dvw = contacts.GetListContacts(" GroupName = '" & Replace(Convert.ToString(GrpItems.SelectedItem), "'", "''") & "'")
+            dvw = contacts.GetListContacts(" GroupName = '" & Replace(Convert.ToString(GrpItems.SelectedItem), "'", "''") & "'" & If(ExtraFilter <> "", " and " & ExtraFilter, ""))
             dvw.Sort = "Name"
             LstContacts.DataContext = dvw
         End If

@@ -303,7 +303,7 @@ Partial Public Class CtrlFavoritesSelection
             GrpItems.SelectedIndex = 0
         End If
 
-        dvw = favorites.GetListFavorites("")
+        dvw = favorites.GetListFavorites(ExtraFilter)
         Me.dvw.Sort = "Name"
         LstFavorites.DataContext = dvw
         _IsLoading = False

@@ -250,7 +250,7 @@ Public Class CtrlMixSelection
         If GrpItems.Items.Count > 0 Then
             GrpItems.SelectedIndex = 0
         End If
-        dvw = mix.GetListMix("")
+        dvw = mix.GetListMix(ExtraFilter)
         dvw.Sort = "Name"
         LstMix.DataContext = dvw
         _IsLoading = False

@@ -238,7 +238,7 @@ Partial Public Class CtrlMultipleLinkSelection
         If GrpItems.Items.Count > 0 Then
             GrpItems.SelectedIndex = 0
         End If
-        dvw = multiplelink.GetListMultipleLink("")
+        dvw = multiplelink.GetListMultipleLink(ExtraFilter)
         dvw.Sort = "Name"
         LstMultipleLink.DataContext = dvw
         _IsLoading = False

@@ -285,7 +285,7 @@ Partial Public Class CtrlSearchRobotsSelection
             GrpItems.SelectedIndex = 0
         End If
 
-        dvw = searchrobots.GetListSearchRobots("")
+        dvw = searchrobots.GetListSearchRobots(ExtraFilter)
         dvw.Sort = "Name"
         LstSearchRobots.DataContext = dvw
 
@@ -313,13 +313,13 @@ Partial Public Class CtrlSearchRobotsSelection
 
         If _IsLoading = False Then
             If GrpItems.SelectedIndex = 0 Then
-                dvw = searchrobots.GetListSearchRobots("")
+                dvw = searchrobots.GetListSearchRobots(ExtraFilter)
                 dvw.Sort = "Name"
                 LstSearchRobots.DataContext = dvw
             Else
                 ' The group name is quoted the same way as the search text, so a name holding an
                 ' apostrophe still forms a valid filter.
-                dvw = searchrobots.GetListSearchRobots(" GroupName = '" & Replace(Convert.ToString(GrpItems.SelectedItem), "'", "''") & "'")
+                dvw = searchrobots.GetListSearchRobots(" GroupName = '" & Replace(Convert.ToString(GrpItems.SelectedItem), "'", "''") & "'" & If(ExtraFilter <> "", " and " & ExtraFilter, ""))
                 dvw.Sort = "Name"
                 LstSearchRobots.DataContext = dvw
             End If

@@ -114,8 +114,7 @@ Partial Public Class CtrlCloudsSelection
     Public Sub Load()
         Dim x As Long
         ' Set before loading so that setting SelectedIndex = 0 in loadAlfabet does not reach
-        ' GrpItems_SelectionChanged. That handler would reload the list without ExtraFilter and
-        ' sort it by Name.
+        ' GrpItems_SelectionChanged. That handler would reload the list sorted by Name.
         _IsLoading = True
         x = options.ViewClouds
         Select Case x
@@ -305,7 +304,7 @@ Partial Public Class CtrlCloudsSelection
         ' Resets the combo to "Everything" without letting its handler reload the list again.
         _IsLoading = True
         If Me.GrpItems.Items.Count > 0 Then Me.GrpItems.SelectedIndex = 0
-        dvw = clouds.GetListClouds("")
+        dvw = clouds.GetListClouds(ExtraFilter)
         dvw.Sort = "Name"
         Me.LstClouds.DataContext = dvw
         _IsLoading = False
@@ -330,11 +329,11 @@ Partial Public Class CtrlCloudsSelection
             ' Index 0 is "Everything". Any other index filters on the group name, with single
             ' quotes doubled.
             If GrpItems.SelectedIndex = 0 Then
-                dvw = clouds.GetListClouds("")
+                dvw = clouds.GetListClouds(ExtraFilter)
                 dvw.Sort = "Name"
                 LstClouds.DataContext = dvw
             Else
-                dvw = clouds.GetListClouds(" GroupName = '" & Replace(Convert.ToString(GrpItems.SelectedItem), "'", "''") & "'")
+                dvw = clouds.GetListClouds(" GroupName = '" & Replace(Convert.ToString(GrpItems.SelectedItem), "'", "''") & "'" & If(ExtraFilter <> "", " and " & ExtraFilter, ""))
                 dvw.Sort = "Name"
                 LstClouds.DataContext = dvw
             End If

@@ -141,7 +141,7 @@ Public Class CtrlMapSelection
         GrpItems.Items.Clear()
         Dim Gr = map.GetGroupName
         ' The group combo is shown only when there are at least two groups. Entry 0 is always
-        ' "Everything", which GrpItems_SelectionChanged treats as no filter.
+        ' "Everything", which GrpItems_SelectionChanged treats as no group filter.
         If Gr.Count > 1 Then
             GrpItems.Items.Clear()
             GrpItems.Items.Add("Everything")
@@ -285,7 +285,7 @@ Public Class CtrlMapSelection
         ' load the same list a second time.
         _IsLoading = True
         If GrpItems.Items.Count > 0 Then GrpItems.SelectedIndex = 0
-        dvw = map.GetListMap("")
+        dvw = map.GetListMap(ExtraFilter)
         dvw.Sort = "Name"
         LstMap.DataContext = dvw
 
@@ -311,12 +311,12 @@ Public Class CtrlMapSelection
         ' filter the list.
         If _IsLoading = True Then Exit Sub
         If GrpItems.SelectedIndex = 0 Then
-            dvw = map.GetListMap("")
+            dvw = map.GetListMap(ExtraFilter)
             dvw.Sort = "Name"
             LstMap.DataContext = dvw
         Else
 
-            dvw = map.GetListMap(" GroupName = '" & Replace(Convert.ToString(GrpItems.SelectedItem), "'", "''") & "'")
+            dvw = map.GetListMap(" GroupName = '" & Replace(Convert.ToString(GrpItems.SelectedItem), "'", "''") & "'" & If(ExtraFilter <> "", " and " & ExtraFilter, ""))
             dvw.Sort = "Name"
             LstMap.DataContext = dvw
         End If
