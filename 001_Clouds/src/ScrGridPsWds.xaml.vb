@@ -28,4 +28,8 @@ Partial Public Class ScrPsWdsGrid
         foo = New System.Speech.Synthesis.SpeechSynthesizer
         foo.SpeakAsync("")
     End Sub
+
+    Private Sub Window1_Closed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Closed
+        foo.Dispose()
+    End Sub
 End Class

@@ -31,4 +31,8 @@ Partial Public Class ScrSearchGrid2
         foo.SpeakAsync("")
     End Sub
 
+    Private Sub Window1_Closed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Closed
+        foo.Dispose()
+    End Sub
+
 End Class
