@@ -130,9 +130,10 @@ Public Class ClsContactLinkType
         Try
             Command.ExecuteNonQuery()
             AddNew = True
-            ' The new ID is read as the highest ContactLinkTypeID after the insert, so this relies
-            ' on each new row getting the largest key.
-            ContactLinkTypeID = GetNewId()
+            ' The new ID is read back on the same connection right after the insert.
+            Command.Parameters.Clear()
+            Command.CommandText = "Select @@IDENTITY"
+            ContactLinkTypeID = Convert.ToInt64(Command.ExecuteScalar())
         Catch OleDbExc As OleDbException
             Dim A$
             A = OleDbExc.Message

@@ -163,9 +163,10 @@ Public Class ClsQuery
         Try
             InsertCommand.ExecuteNonQuery()
             AddNew = True
-            ' QueryID becomes the largest ID in the table after the insert. It is not a value
-            ' returned by the insert itself, and it is 0 if that lookup fails.
-            QueryID = GetNewId()
+            ' QueryID is read back on the same connection right after the insert.
+            InsertCommand.Parameters.Clear()
+            InsertCommand.CommandText = "Select @@IDENTITY"
+            QueryID = Convert.ToInt64(InsertCommand.ExecuteScalar())
         Catch exp As OleDbException
             Dim msg As String
             msg = exp.Message

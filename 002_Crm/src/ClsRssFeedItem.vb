@@ -376,9 +376,10 @@ Public Class ClsRssFeedItem
 		End If
 		Try
 			MyCommand.ExecuteNonQuery()
-			' The new row's ID is taken to be the largest ID in the table after the insert. If
-			' that lookup fails, GetNewId gives 0.
-			RssFeedItemID = GetNewId()
+			' The new row's ID is read back on the same connection right after the insert.
+			MyCommand.Parameters.Clear()
+			MyCommand.CommandText = "Select @@IDENTITY"
+			RssFeedItemID = Convert.ToInt64(MyCommand.ExecuteScalar())
 			Return True
 		Catch e As OleDb.OleDbException
 			Dim tm As String = e.Message
