@@ -670,26 +670,16 @@ End Property
     End Property
 
     ''' <summary>
-    ''' The next display position is the highest Sequence in the freshly reloaded list plus one.
-    ''' For example, values 1, 2 and 5 give 6, and an empty list gives 1. The list comes from
-    ''' GetListMap, so for non-administrators it covers only the rows that list returns. On any
-    ''' error a message box is shown and 0 is returned.
+    ''' The next display position is the highest Sequence in the table plus one, also for a
+    ''' non-administrator who sees only some rows. For example, values 1, 2 and 5 give 6, and an
+    ''' empty table gives 1. On any error a message box is shown and 0 is returned.
     ''' </summary>
     Private Function GetNewSequence() As Long
         Try
             ResetList()
             OpenConnection()
-            If GlDataView.Count = 0 Then
-                Return 1
-            End If
-
             GlDataView.Sort = "Sequence"
-
-            Dim LastRecord As DataRowView
-            LastRecord = GlDataView(GlDataView.Count - 1)
-
-            GetNewSequence = Convert.ToInt64(LastRecord("Sequence"))
-            GetNewSequence += 1
+            Return NewSequence("Map")
         Catch ex As Exception
             MsgBox(ex.Message)
             Exit Function

@@ -545,13 +545,8 @@ Public Class ClsMultipleLink
 			'need to sort dvwdata in order
 			ResetList()
 			OpenConnection()
-			If GlDataView.Count = 0 Then
-				Return 1
-			Else
-				GlDataView.Sort = "Sequence"
-				GetNewSequence = Convert.ToInt64(GlDataView(GlDataView.Count - 1)("Sequence"))
-				GetNewSequence = GetNewSequence + 1
-			End If
+			GlDataView.Sort = "Sequence"
+			Return NewSequence("MultipleLink")
 		Catch e As Exception
 			' On any error the message is shown and the function returns 0, so the new row gets
 			' Sequence 0.

@@ -567,22 +567,15 @@ Public Class ClsMultipleSearch
         End Set
     End Property
     ''' <summary>
-    ''' Returns one more than the highest Sequence in the freshly reloaded list, or 1 when the list
-    ''' is empty. For example, stored sequences 1, 3 and 7 give 8. On any exception it shows a
+    ''' Returns one more than the highest Sequence in the table, or 1 when the table is empty. For example, stored sequences 1, 3 and 7 give 8. On any exception it shows a
     ''' message box and returns 0, the default for Long.
     ''' </summary>
     Private Function GetNewSequence() As Long
         Try
             ResetList()
             OpenConnection()
-            If GlDataView.Count = 0 Then
-                GetNewSequence = 1
-                Exit Function
-            End If
-            ' Ascending sort puts the largest Sequence in the last row, which the next line reads.
             GlDataView.Sort = "Sequence"
-            GetNewSequence = Convert.ToInt64(GlDataView.Item(GlDataView.Count - 1)("Sequence"))
-            GetNewSequence = GetNewSequence + 1
+            Return NewSequence("MultipleSearch")
         Catch myException As System.Exception
             MsgBox(myException.Message)
         End Try

@@ -1074,32 +1074,23 @@ Public Class ClsSearchRobots
     End Property
 
     ''' <summary>
-    ''' Returns the highest Sequence in the freshly loaded list plus one, e.g. stored values 1, 2
-    ''' and 5 give 6; an empty list gives 1. On an exception it shows the message and returns 0, the
+    ''' Returns the highest Sequence in the table plus one, e.g. stored values 1, 2 and 5 give 6;
+    ''' an empty table gives 1. On an exception it shows the message and returns 0, the
     ''' Long default.
     ''' </summary>
     Private Function GetNewSequence() As Long
 
         Try
-            ' Reloads so rows inserted since the last list load are counted. For a
-            ' non-administrator the list comes from the rewritten query, so only the rows it
-            ' returns are considered.
+            ' Reloads the cached list. The highest Sequence is read from the whole table, also
+            ' for a non-administrator, whose list holds only some rows.
             ResetList()
 
             OpenConnection()
 
-            If GlDataView.Count = 0 Then
-                Return 1
-            End If
-            
-            ' An ascending sort puts the highest Sequence in the last row. This Sort stays on the
-            ' cached view, which does not yet hold the row AddNew is about to insert; call
-            ' ResetList to see it.
+            ' This Sort stays on the cached view, which does not yet hold the row AddNew is about
+            ' to insert; call ResetList to see it.
             GlDataView.Sort = "Sequence"
-
-            GetNewSequence = Convert.ToInt64(GlDataView.Item(GlDataView.Count - 1)("Sequence"))
-
-            GetNewSequence = GetNewSequence + 1
+            Return NewSequence("SearchRobots")
 
         Catch ex As Exception
 
