@@ -551,6 +551,7 @@ Public Class ClsGroups
         ' switched back off afterwards. Rows whose GroupID already exists make Fetch succeed and
         ' are skipped, which prevents duplicates.
         NoNewGuid = True
+        Try
         For I As Integer = 0 To Dvw.Count - 1
             GroupID = New Guid(Convert.ToString(Dvw(I)("GroupID")))
             If Not Fetch(GroupID) Then
@@ -584,7 +585,9 @@ Public Class ClsGroups
                 AddNew()
             End If
         Next
+        Finally
         NoNewGuid = False
+        End Try
     End Function
 
     Public Function FieldExist(ByVal Name As String, ByVal dvw As DataView) As Boolean

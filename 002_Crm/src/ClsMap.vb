@@ -760,17 +760,18 @@ End Property
     ''' </summary>
     Public Function ImportDataView(ByVal Dvw As DataView)
 
-        ' Stays True for the whole loop so AddNew reuses each source key. Only a normal end of
-        ' the loop sets it back, so an exception inside the loop leaves it True.
+        ' Stays True for the whole loop so AddNew reuses each source key, and is set back also
+        ' when an exception leaves the loop.
         NoNewGuid = True
+        Try
         For i As Integer = 0 To Dvw.Count - 1
-            MapID = New Guid(CType(Dvw(i)("MapID"), String))
+            MapID = New Guid(Convert.ToString(Dvw(i)("MapID")))
             ' A failed Fetch has already called Clear, so columns that are missing or null in
             ' this row take the cleared defaults, not values from the previous row.
             If Not Fetch(MapID) Then
 
                 If FieldExist("MapID", Dvw) Then
-                    If Not IsDBNull(Dvw(i)("MapID")) Then MapID = New Guid(CType(Dvw(i)("MapID"), String))
+                    If Not IsDBNull(Dvw(i)("MapID")) Then MapID = New Guid(Convert.ToString(Dvw(i)("MapID")))
                 End If
 
                 If FieldExist("Name", Dvw) Then
@@ -794,7 +795,7 @@ End Property
                 End If
 
                 If FieldExist("GroupID", Dvw) Then
-                    If Not IsDBNull(Dvw(i)("GroupID")) Then GroupID = New Guid(CType(Dvw(i)("GroupID"), String))
+                    If Not IsDBNull(Dvw(i)("GroupID")) Then GroupID = New Guid(Convert.ToString(Dvw(i)("GroupID")))
                 End If
 
                 If FieldExist("NeverClose", Dvw) Then
@@ -806,7 +807,7 @@ End Property
                 End If
 
                 If FieldExist("UserID", Dvw) Then
-                    If Not IsDBNull(Dvw(i)("UserID")) Then UserID = New Guid(CType(Dvw(i)("UserID"), String))
+                    If Not IsDBNull(Dvw(i)("UserID")) Then UserID = New Guid(Convert.ToString(Dvw(i)("UserID")))
                 End If
 
                 If FieldExist("Sequence", Dvw) Then
@@ -817,7 +818,9 @@ End Property
                 AddNew()
             End If
         Next
+        Finally
         NoNewGuid = False
+        End Try
     End Function
 
 

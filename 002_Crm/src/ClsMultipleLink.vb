@@ -603,8 +603,9 @@ Public Class ClsMultipleLink
     End Function
 	Public Function ImportDataView(ByVal Dvw As DataView)
 		NoNewGuid = True
+		Try
 		For LINE As Integer = 0 To Dvw.Count - 1
-			MutipleLinkID = New Guid(CType(Dvw.Item(LINE).Item("MutipleLinkID"), String))
+			MutipleLinkID = New Guid(Convert.ToString(Dvw.Item(LINE).Item("MutipleLinkID")))
 			' Rows whose ID already exists are skipped. Fetch clears every field and then keeps
 			' the requested ID even when no row matches, so each new row starts from defaults plus
 			' its own ID.
@@ -614,7 +615,7 @@ Public Class ClsMultipleLink
 				' Clear in place.
 				If FieldExist("MutipleLinkID", Dvw) Then
 					If Not IsDBNull(Dvw.Item(LINE).Item("MutipleLinkID")) Then
-						MutipleLinkID = New Guid(CType(Dvw.Item(LINE).Item("MutipleLinkID"), String))
+						MutipleLinkID = New Guid(Convert.ToString(Dvw.Item(LINE).Item("MutipleLinkID")))
 					End If
 				End If
 				If FieldExist("Name", Dvw) Then
@@ -629,7 +630,7 @@ Public Class ClsMultipleLink
 				End If
 				If FieldExist("GroupID", Dvw) Then
 					If Not IsDBNull(Dvw.Item(LINE).Item("GroupID")) Then
-						GroupID = New Guid(CType(Dvw.Item(LINE).Item("GroupID"), String))
+						GroupID = New Guid(Convert.ToString(Dvw.Item(LINE).Item("GroupID")))
 					End If
 				End If
 				If FieldExist("PrivateItem", Dvw) Then
@@ -639,7 +640,7 @@ Public Class ClsMultipleLink
 				End If
 				If FieldExist("UserID", Dvw) Then
 					If Not IsDBNull(Dvw.Item(LINE).Item("UserID")) Then
-						UserID = New Guid(CType(Dvw.Item(LINE).Item("UserID"), String))
+						UserID = New Guid(Convert.ToString(Dvw.Item(LINE).Item("UserID")))
 					End If
 				End If
 				If FieldExist("DefaultValue", Dvw) Then
@@ -665,7 +666,9 @@ Public Class ClsMultipleLink
 		Next
 		' This is reset only after the whole loop, so AddNew outside an import generates IDs
 		' again.
+		Finally
 		NoNewGuid = False
+		End Try
 	End Function
 	Public Function FieldExist(ByVal Name As String, ByVal dvw As DataView) As Boolean
 		Dim col As Integer

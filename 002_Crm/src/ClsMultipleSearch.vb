@@ -643,18 +643,19 @@ Public Class ClsMultipleSearch
     Public Function ImportDataView(ByVal Dvw As DataView)
 
         NoNewGuid = True
+        Try
         Dim Ctr As Integer
         For Ctr = 0 To Dvw.Count - 1
             ' This column is read before any FieldExist check, so the view must contain
             ' MultipeSearchID and it must not be NULL.
-            MultipeSearchID = New Guid(CStr(Dvw(Ctr)("MultipeSearchID")))
+            MultipeSearchID = New Guid(Convert.ToString(Dvw(Ctr)("MultipeSearchID")))
             ' A failed Fetch has already called Clear. Columns that are missing or NULL in the
             ' source row therefore keep their cleared defaults.
             If Fetch(MultipeSearchID) Then
                 Continue For
             Else
                 If FieldExist("MultipeSearchID", Dvw) Then
-                    If Not IsDBNull(Dvw(Ctr)("MultipeSearchID")) Then MultipeSearchID = New Guid(CStr(Dvw(Ctr)("MultipeSearchID")))
+                    If Not IsDBNull(Dvw(Ctr)("MultipeSearchID")) Then MultipeSearchID = New Guid(Convert.ToString(Dvw(Ctr)("MultipeSearchID")))
                 End If
                 If FieldExist("Name", Dvw) Then
                     If Not IsDBNull(Dvw(Ctr)("Name")) Then Name = Dvw(Ctr)("Name")
@@ -663,7 +664,7 @@ Public Class ClsMultipleSearch
                     If Not IsDBNull(Dvw(Ctr)("Description")) Then Description = Dvw(Ctr)("Description")
                 End If
                 If FieldExist("GroupID", Dvw) Then
-                    If Not IsDBNull(Dvw(Ctr)("GroupID")) Then GroupID = New Guid(CStr(Dvw(Ctr)("GroupID")))
+                    If Not IsDBNull(Dvw(Ctr)("GroupID")) Then GroupID = New Guid(Convert.ToString(Dvw(Ctr)("GroupID")))
                 End If
                 If FieldExist("NeverClose", Dvw) Then
                     If Not IsDBNull(Dvw(Ctr)("NeverClose")) Then NeverClose = Dvw(Ctr)("NeverClose")
@@ -672,7 +673,7 @@ Public Class ClsMultipleSearch
                     If Not IsDBNull(Dvw(Ctr)("PrivateItem")) Then PrivateItem = Dvw(Ctr)("PrivateItem")
                 End If
                 If FieldExist("UserID", Dvw) Then
-                    If Not IsDBNull(Dvw(Ctr)("UserID")) Then UserID = New Guid(CStr(Dvw(Ctr)("UserID")))
+                    If Not IsDBNull(Dvw(Ctr)("UserID")) Then UserID = New Guid(Convert.ToString(Dvw(Ctr)("UserID")))
                 End If
                 If FieldExist("Sequence", Dvw) Then
                     If Not IsDBNull(Dvw(Ctr)("Sequence")) Then Sequence = Dvw(Ctr)("Sequence")
@@ -685,7 +686,9 @@ Public Class ClsMultipleSearch
             End If
         Next
         ' Restores normal behaviour so later AddNew calls generate new Guids again.
+        Finally
         NoNewGuid = False
+        End Try
     End Function
 
     ''' <summary>

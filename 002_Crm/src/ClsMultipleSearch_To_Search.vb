@@ -482,6 +482,7 @@ Public Class ClsMultipleSearch_To_Search
         ' Keeps the imported IDs for AddNew instead of generating new ones. The flag is reset
         ' after the loop.
         NoNewGuid = True
+        Try
         For I As Integer = 0 To Dvw.Count - 1 Step 1
             ' Every source row must have a non-null ID readable as a Guid, because it is read here
             ' before any column check.
@@ -512,7 +513,9 @@ Public Class ClsMultipleSearch_To_Search
                 AddNew()
             End If
         Next
+        Finally
         NoNewGuid = False
+        End Try
     End Function
 
     ''' <summary>

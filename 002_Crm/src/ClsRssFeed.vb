@@ -851,17 +851,18 @@ End Property
     ''' checked.
     ''' </summary>
     Public Function ImportDataView(ByVal Dvw As DataView)
-        ' AddNew must keep the imported keys instead of creating new ones. If an exception leaves
-        ' the loop, the flag stays True.
+        ' AddNew must keep the imported keys instead of creating new ones. The flag is set back
+        ' also when an exception leaves the loop.
         NoNewGuid = True
+        Try
         For X As Integer = 0 To Dvw.Count - 1
-            Me.RssFeedID = New Guid(CStr(Dvw(X).Item("RssFeedID")))
+            Me.RssFeedID = New Guid(Convert.ToString(Dvw(X).Item("RssFeedID")))
             ' A failed Fetch has already called Clear, so columns missing from Dvw get the
             ' defaults rather than values from the previous row.
             If Fetch(RssFeedID) = False Then
                 If FieldExist("RssFeedID", Dvw) Then
                     If Not IsDBNull(Dvw(X).Item("RssFeedID")) Then
-                        Me.RssFeedID = New Guid(CStr(Dvw(X).Item("RssFeedID")))
+                        Me.RssFeedID = New Guid(Convert.ToString(Dvw(X).Item("RssFeedID")))
                     End If
                 End If
                 If FieldExist("Name", Dvw) Then
@@ -886,7 +887,7 @@ End Property
                 End If
                 If FieldExist("GroupID", Dvw) Then
                     If Not IsDBNull(Dvw(X).Item("GroupID")) Then
-                        Me.GroupID = New Guid(CStr(Dvw(X).Item("GroupID")))
+                        Me.GroupID = New Guid(Convert.ToString(Dvw(X).Item("GroupID")))
                     End If
                 End If
                 If FieldExist("NeverClose", Dvw) Then
@@ -901,7 +902,7 @@ End Property
                 End If
                 If FieldExist("UserID", Dvw) Then
                     If Not IsDBNull(Dvw(X).Item("UserID")) Then
-                        Me.UserID = New Guid(CStr(Dvw(X).Item("UserID")))
+                        Me.UserID = New Guid(Convert.ToString(Dvw(X).Item("UserID")))
                     End If
                 End If
                 If FieldExist("Sequence", Dvw) Then
@@ -935,7 +936,9 @@ End Property
                 AddNew()
             End If
         Next
+        Finally
         NoNewGuid = False
+        End Try
     End Function
 
     ''' <summary>

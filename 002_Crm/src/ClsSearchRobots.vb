@@ -1195,18 +1195,19 @@ Public Class ClsSearchRobots
     ''' just cleared the fields, so columns absent from the source keep their cleared values.
     ''' </summary>
     Public Function ImportDataView(ByVal Dvw As DataView)
-        ' Makes AddNew keep each source ID instead of generating one. It is reset only after the
-        ' loop, so an exception inside the loop leaves the flag True.
+        ' Makes AddNew keep each source ID instead of generating one. It is reset after the
+        ' loop, also when an exception leaves it.
         NoNewGuid = True
+        Try
         For i As Integer = 0 To Dvw.Count - 1
             ' The source must hold a non-null SearchRobotsID whose text New Guid accepts;
             ' otherwise this line throws.
-            SearchRobotsID = New Guid(CStr(Dvw.Item(i)("SearchRobotsID")))
+            SearchRobotsID = New Guid(Convert.ToString(Dvw.Item(i)("SearchRobotsID")))
             If Me.Fetch(SearchRobotsID) = False Then
 				'inicio campo tipo key Guid
 				If Me.FieldExist("SearchRobotsID", Dvw) Then
 					If Not IsDBNull(Dvw.Item(i)("SearchRobotsID")) Then
-						SearchRobotsID = New Guid(CStr(Dvw.Item(i)("SearchRobotsID")))
+						SearchRobotsID = New Guid(Convert.ToString(Dvw.Item(i)("SearchRobotsID")))
 					End If
 				End If
 				'fin campo tipo key Guid
@@ -1229,7 +1230,7 @@ Public Class ClsSearchRobots
 				'inicio campo tipo Guid
 				If Me.FieldExist("GroupID", Dvw) Then
 					If Not IsDBNull(Dvw.Item(i)("GroupID")) Then
-						GroupID = New Guid(CStr(Dvw.Item(i)("GroupID")))
+						GroupID = New Guid(Convert.ToString(Dvw.Item(i)("GroupID")))
 					End If
 				End If
 				'fin campo tipo Guid
@@ -1278,7 +1279,7 @@ Public Class ClsSearchRobots
 				'inicio campo tipo Guid
 				If Me.FieldExist("UserID", Dvw) Then
 					If Not IsDBNull(Dvw.Item(i)("UserID")) Then
-						UserID = New Guid(CStr(Dvw.Item(i)("UserID")))
+						UserID = New Guid(Convert.ToString(Dvw.Item(i)("UserID")))
 					End If
 				End If
 				'fin campo tipo Guid
@@ -1300,7 +1301,9 @@ Public Class ClsSearchRobots
 				Me.AddNew()
 			End If
         Next
+		Finally
 		NoNewGuid = False
+		End Try
     End Function
 
     Function FieldExist(ByVal Name As String, ByVal dvw As DataView) As Boolean

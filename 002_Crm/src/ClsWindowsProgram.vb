@@ -896,8 +896,8 @@ Public Class ClsWindowsProgram
 
 	''' <summary>
 	''' Inserts each row of Dvw whose WindowProgramID is not yet in the table; rows already present
-	''' are left unchanged, not updated. Every row must carry a WindowProgramID that CStr and the
-	''' Guid constructor accept. NoNewGuid is held True for the whole loop so AddNew keeps the
+	''' are left unchanged, not updated. Every row must carry a WindowProgramID that the Guid
+	''' constructor accepts. NoNewGuid is held True for the whole loop so AddNew keeps the
 	''' source keys.
 	''' </summary>
 	Public Function ImportDataView(ByVal Dvw As DataView) As Object
@@ -906,14 +906,14 @@ Public Class ClsWindowsProgram
 		Try
 		Dim X As Integer
 		For X = 0 To Dvw.Count - 1
-			WindowProgramID = New System.Guid(CStr(Dvw(X)("WindowProgramID")))
+			WindowProgramID = New System.Guid(Convert.ToString(Dvw(X)("WindowProgramID")))
 
 			' Fetch clears all fields first, so columns that are missing or null in the source row
 			' keep their default values instead of values from the previous row.
 			If Not Fetch(Me.WindowProgramID) Then
 				If FieldExist("WindowProgramID", Dvw) Then
 					If Not IsDBNull(Dvw(X)("WindowProgramID")) Then
-						WindowProgramID = New System.Guid(CStr(Dvw(X)("WindowProgramID")))
+						WindowProgramID = New System.Guid(Convert.ToString(Dvw(X)("WindowProgramID")))
 					End If
 				End If
 
@@ -973,13 +973,13 @@ Public Class ClsWindowsProgram
 
 				If FieldExist("UserID", Dvw) Then
 					If Not IsDBNull(Dvw(X)("UserID")) Then
-						UserID = New System.Guid(CStr(Dvw(X)("UserID")))
+						UserID = New System.Guid(Convert.ToString(Dvw(X)("UserID")))
 					End If
 				End If
 
 				If FieldExist("GroupID", Dvw) Then
 					If Not IsDBNull(Dvw(X)("GroupID")) Then
-						GroupID = New System.Guid(CStr(Dvw(X)("GroupID")))
+						GroupID = New System.Guid(Convert.ToString(Dvw(X)("GroupID")))
 					End If
 				End If
 
