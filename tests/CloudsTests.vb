@@ -96,14 +96,16 @@ Public Class CloudsTests
 
     ''' <summary>
     ''' The browser tab's cloud website: the file is fetched from the site for the view (Respons)
-    ''' or only its presence told (ResponsPassive); a site without one gives none, whatever the site
-    ''' before it gave.
+    ''' or only its presence told (ResponsPassive); a site without one, or one that answers with no
+    ''' XML, gives none, whatever the site before it gave.
     ''' </summary>
     <Fact>
     Public Sub ACloudWebsiteIsFetchedFromItsSiteOrFoundMissing()
         Dim Server As HttpListener = Nothing
         Dim Url = Serve("<RootWebCloud><Title>Family</Title></RootWebCloud>", Server)
         Dim Missing = "http://127.0.0.1:" & FreePort() & "/cloud.xml"
+        Dim Plain As HttpListener = Nothing
+        Dim PlainUrl = Serve("Not found", Plain)
         Dim Download As New FtpFileDownload
         Dim Answers As New Concurrent.BlockingCollection(Of Object)
         AddHandler Download.Respons, Sub(Xml) Answers.Add(If(Xml, "(nothing)"))
@@ -115,8 +117,11 @@ Public Class CloudsTests
             Assert.Equal(False, Answers.Take(New Threading.CancellationTokenSource(10000).Token))
             Download.GetCloudWebsite(Missing, False)
             Assert.Equal("(nothing)", Answers.Take(New Threading.CancellationTokenSource(10000).Token))
+            Download.GetCloudWebsite(PlainUrl, False)
+            Assert.Equal("(nothing)", Answers.Take(New Threading.CancellationTokenSource(10000).Token))
         Finally
             Server.Stop()
+            Plain.Stop()
         End Try
     End Sub
 

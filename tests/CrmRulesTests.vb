@@ -29,6 +29,7 @@ Public Class CrmRulesTests
         LogOn(me_, group, False)
         Assert.Equal("Granted,Mine", Names(New ClsMap().GetListMap("")))
         Assert.Equal("Mine", Names(New ClsMap().GetListMap("Map.Name Like '%i%'")))
+        Assert.Equal("Mine", Names(New ClsMap().GetListMap("Map.Name = 'NotGranted' Or Map.Name = 'Mine'")))
 
         LogOn(me_, group, False, EveryThingExceptThis:=True)
         Assert.Equal("Mine,NotGranted", Names(New ClsMap().GetListMap("")))
@@ -75,6 +76,7 @@ Public Class CrmRulesTests
         Assert.Equal(1, list.Count)
         Assert.True(c.Fetch(CType(list(0)("ContactID"), Guid)))
         Assert.Equal(g.GroupID, c.GroupId)
+        Assert.Equal("Our links", c.Description)
         Assert.Equal(1, c.ViewWebCloud)
         Assert.Equal("http://cloud.example/acw_1.xml", c.CloudWebSite)
     End Sub

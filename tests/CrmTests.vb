@@ -173,6 +173,10 @@ Public Class CrmTests
         Assert.Equal(True, list(0)("AutoLoad"))
         Assert.True(s.Delete())
         Assert.False(s.ExistsName("Wiki"))
+
+        ' The results page of an auto-loaded search is split at its headings into result tabs.
+        Dim Page As New Clouds.SearchPage("<H3><A href=""http://a.example"">Alpha</A></H3>About Alpha")
+        Assert.Equal("http://a.example", Assert.Single(Page.items.Cast(Of Clouds.ItemSearch)).TitleLink)
     End Sub
 
     <Fact>
