@@ -1,7 +1,7 @@
 Imports System
 
 Public Class RsFeedAddToTables
-    Dim foo As System.Speech.Synthesis.SpeechSynthesizer
+    Dim Synthesizer As System.Speech.Synthesis.SpeechSynthesizer
     Dim _RssFeedRootID As Integer
     Property RssFeedRootID() As Integer
         Get

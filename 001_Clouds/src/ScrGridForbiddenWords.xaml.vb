@@ -3,7 +3,7 @@ Imports Crm
 Imports UserControls
 Partial Public Class ScrForbiddenWordsGrid
     Inherits System.Windows.Window
-    Dim foo As System.Speech.Synthesis.SpeechSynthesizer
+    Dim Synthesizer As System.Speech.Synthesis.SpeechSynthesizer
     Private Sub Window1_Loaded(ByVal sender As Object, ByVal e As System.Windows.RoutedEventArgs) Handles Window1.Loaded
 
     End Sub
@@ -23,11 +23,11 @@ Partial Public Class ScrForbiddenWordsGrid
         Me.Width = DataGridForbiddenWords.GetIdealWidth()
         ' The field keeps the synthesizer referenced after the constructor. The empty string
         ' speaks nothing audible.
-        foo = New System.Speech.Synthesis.SpeechSynthesizer
-        foo.SpeakAsync("")
+        Synthesizer = New System.Speech.Synthesis.SpeechSynthesizer
+        Synthesizer.SpeakAsync("")
     End Sub
 
     Private Sub Window1_Closed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Closed
-        foo.Dispose()
+        Synthesizer.Dispose()
     End Sub
 End Class

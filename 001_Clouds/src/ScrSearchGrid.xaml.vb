@@ -11,7 +11,7 @@ Imports System.Speech.Synthesis
 
 Partial Public Class ScrSearchGrid
 
-    Dim foo As SpeechSynthesizer
+    Dim Synthesizer As SpeechSynthesizer
 
     Private Sub Window1_Loaded(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles Window1.Loaded
 
@@ -34,9 +34,9 @@ Partial Public Class ScrSearchGrid
 
         ' Add any initialization after the InitializeComponent() call.
         Me.Width = DataGridSearch.GetIdealWidth
-        foo = New SpeechSynthesizer
+        Synthesizer = New SpeechSynthesizer
 
-        foo.SpeakAsync("")
+        Synthesizer.SpeakAsync("")
 
 
     End Sub

@@ -8,13 +8,13 @@ Partial Public Class ScrGroupsGrid2
     End Sub
 
     Private Sub Window1_Closed(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Closed
-        If foo IsNot Nothing Then
-            foo.Dispose()
-            foo = Nothing
+        If Synthesizer IsNot Nothing Then
+            Synthesizer.Dispose()
+            Synthesizer = Nothing
         End If
     End Sub
 
-    Dim foo As System.Speech.Synthesis.SpeechSynthesizer
+    Dim Synthesizer As System.Speech.Synthesis.SpeechSynthesizer
     Public Sub New()
 
         ' Llamada necesaria para el diseñador.
@@ -27,9 +27,9 @@ Partial Public Class ScrGroupsGrid2
         DataGridGroups.SelectFirstRow()
         Me.Width = DataGridGroups.GetIdealWidth
         ' Agregue cualquier inicialización después de la llamada a InitializeComponent() .
-        foo = New System.Speech.Synthesis.SpeechSynthesizer
+        Synthesizer = New System.Speech.Synthesis.SpeechSynthesizer
 
-        foo.SpeakAsync("")
+        Synthesizer.SpeakAsync("")
     End Sub
 
 End Class

@@ -10,7 +10,7 @@ Imports System.Speech.Synthesis
 Partial Public Class ScrSearchGrid2
 
 #Region "Declarations"
-    Dim foo As SpeechSynthesizer
+    Dim Synthesizer As SpeechSynthesizer
 #End Region
 
     Private Sub Window1_Loaded(ByVal sender As Object, ByVal e As RoutedEventArgs) Handles Window1.Loaded
@@ -27,12 +27,12 @@ Partial Public Class ScrSearchGrid2
         DataGridSearch.BindData()
         DataGridSearch.SelectFirstRow()
         Me.Width = DataGridSearch.GetIdealWidth
-        foo = New SpeechSynthesizer
-        foo.SpeakAsync("")
+        Synthesizer = New SpeechSynthesizer
+        Synthesizer.SpeakAsync("")
     End Sub
 
     Private Sub Window1_Closed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Closed
-        foo.Dispose()
+        Synthesizer.Dispose()
     End Sub
 
 End Class

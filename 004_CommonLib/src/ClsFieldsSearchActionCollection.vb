@@ -247,7 +247,7 @@ Public Class ClsFieldsSearchActionCollection
 
     Function IsGuid(ByVal strGuid As String)
         Try
-            Dim fooGuid = New Guid(strGuid)
+            Dim ParsedGuid = New Guid(strGuid)
 
             Return True
 
