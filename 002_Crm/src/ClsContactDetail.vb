@@ -582,8 +582,7 @@ Public Class ClsContactDetail
             Return Me.AddNew()
 
         Else
-            Dim Converter As System.ComponentModel.GuidConverter = New System.ComponentModel.GuidConverter
-            Return Me.Fetch(New System.Guid(Converter.ConvertToString(DvwContactDetail(0)("ContactDetailID"))))
+            Return Me.Fetch(New System.Guid(DvwContactDetail(0)("ContactDetailID").ToString()))
         End If
     End Function
     ''' <summary>

@@ -382,8 +382,7 @@ Public Class ClsGroupToClouds
 			FetchFirst = AddNew()
 		Else
 			' The key of the first row is read as a string and turned back into a Guid.
-			Dim gc As New System.ComponentModel.GuidConverter
-			FetchFirst = Fetch(New System.Guid(gc.ConvertToString(DvwGroupToClouds(0)("CloudToGroupID"))))
+			FetchFirst = Fetch(New System.Guid(DvwGroupToClouds(0)("CloudToGroupID").ToString()))
 		End If
 	End Function
 

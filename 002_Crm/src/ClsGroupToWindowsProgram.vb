@@ -329,8 +329,7 @@ Public Class ClsGroupToWindowsProgram
                GetDefaulValues()
                FetchFirst = AddNew()
            Else
-               Dim gc As New System.ComponentModel.GuidConverter
-               FetchFirst = Fetch(New Guid(gc.ConvertToString(DvwGroupToWindowsProgram.Item(0)("WindowsProgramToGroupID"))))
+               FetchFirst = Fetch(New Guid(DvwGroupToWindowsProgram.Item(0)("WindowsProgramToGroupID").ToString()))
            End If
        End Function
 
