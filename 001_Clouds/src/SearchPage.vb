@@ -28,7 +28,7 @@ Public Class SearchPage
         Dim start_a As Integer = 0
         Dim end_s As Integer = 0
         Dim start_a_end As Integer = 0
-        Dim Infattringstravern As Integer = 0
+        Dim NextHeadingStart As Integer = 0
         Dim index As Integer = 1
 
         Dim Laaste As Boolean
@@ -42,18 +42,18 @@ Public Class SearchPage
             If start_a_end = 0 Then Exit Do
             ' With no later heading, the entry runs to the end. Len + 1 makes the Mid length below
             ' reach the last character.
-            Infattringstravern = InStr(start_a_end + 1, fileContents, StartLevelTagStart)
-            If Infattringstravern = 0 Then
-                Infattringstravern = Len(fileContents) + 1
+            NextHeadingStart = InStr(start_a_end + 1, fileContents, StartLevelTagStart)
+            If NextHeadingStart = 0 Then
+                NextHeadingStart = Len(fileContents) + 1
                 Laaste = True
             End If
 
-            If Infattringstravern <> 0 Then
+            If NextHeadingStart <> 0 Then
                 Dim I As New ItemSearch
 
                 ' Example: "</H3>" at 10 and the next "<H3" at 40 gives Mid from 15 with length 40
                 ' - 10 - 5 = 25, which is positions 15 to 39.
-                I.FullText = Mid(fileContents, start_a_end + Len(StartLevelTagEnd), Infattringstravern - start_a_end - Len(StartLevelTagEnd))
+                I.FullText = Mid(fileContents, start_a_end + Len(StartLevelTagEnd), NextHeadingStart - start_a_end - Len(StartLevelTagEnd))
                 ' HTag spans from "<H3" through "</H3>" inclusive.
                 I.HTag = Mid(fileContents, start_a, start_a_end - start_a + Len(StartLevelTagEnd))
                 I.Analyze()
@@ -62,7 +62,7 @@ Public Class SearchPage
                 End If
                 items.Add(I)
                 If Laaste Then Exit Do
-                index = Infattringstravern
+                index = NextHeadingStart
             End If
 
         Loop
