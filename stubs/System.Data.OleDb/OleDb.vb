@@ -146,28 +146,26 @@ Public Class OleDbCommand
     End Sub
 
     Public Function ExecuteNonQuery() As Integer
-        If Connection Is Nothing OrElse Connection.State <> ConnectionState.Open Then
-            Throw New InvalidOperationException("ExecuteNonQuery requires an open and available Connection.")
-        End If
-        Try
-            Using Cmd = Build()
-                Return Cmd.ExecuteNonQuery()
-            End Using
-        Catch ex As SqliteException
-            Throw New OleDbException(ex.Message, ex)
-        End Try
+        Return Execute(Function(Cmd) Cmd.ExecuteNonQuery(), "ExecuteNonQuery")
     End Function
 
     ''' <summary>
     ''' The first column of the first row, Nothing when there is no row.
     ''' </summary>
     Public Function ExecuteScalar() As Object
+        Return Execute(Function(Cmd) Cmd.ExecuteScalar(), "ExecuteScalar")
+    End Function
+
+    ''' <summary>
+    ''' Runs the built command on the open connection; database errors surface as OleDbException.
+    ''' </summary>
+    Private Function Execute(Of T)(ByVal Run As Func(Of SqliteCommand, T), ByVal Name As String) As T
         If Connection Is Nothing OrElse Connection.State <> ConnectionState.Open Then
-            Throw New InvalidOperationException("ExecuteScalar requires an open and available Connection.")
+            Throw New InvalidOperationException(Name & " requires an open and available Connection.")
         End If
         Try
             Using Cmd = Build()
-                Return Cmd.ExecuteScalar()
+                Return Run(Cmd)
             End Using
         Catch ex As SqliteException
             Throw New OleDbException(ex.Message, ex)
