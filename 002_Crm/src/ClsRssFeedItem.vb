@@ -247,7 +247,7 @@ Public Class ClsRssFeedItem
 		Dim MyCrypto As New CommonLib.CryptoCore
 		OpenConnection()
 		Dim SqlInsert As String
-		' Insert does not supply RssFeedItemID. The new ID is read back afterwards by GetNewId.
+		' Insert does not supply RssFeedItemID. The new ID is read back afterwards with @@IDENTITY.
 		SqlInsert = "Insert Into RssFeedItem (" & _
 			"  [RssFeedRootID]," & _
 			"  [Read]," & _
