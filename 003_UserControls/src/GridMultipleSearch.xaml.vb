@@ -159,10 +159,13 @@ Public Class GridMultipleSearch
         End Set
     End Property
     Public Function BindData() As Boolean
-        ' Every reload returns to Sequence order, which the up and down buttons depend on.
+        ' Every reload returns to Sequence order, which the up and down buttons depend on, so
+        ' they are switched on again after a header sort.
         CurrentSortField = "Sequence"
         MultipleSearch.DvwMultipleSearch.Sort = "Sequence"
         DvwMultipleSearch = MultipleSearch.DvwMultipleSearch
+        BtnUp.IsEnabled = True
+        BtnDown.IsEnabled = True
     End Function
     
     Public Function BindDataFilter(ByVal Filter As String) As Boolean
@@ -525,6 +528,7 @@ Public Class GridMultipleSearch
     Public Sub CommandUp()
         Dim rv As DataRowView
         rv = LstMultipleSearch.SelectedItem
+        If rv Is Nothing Then Exit Sub
         Dim Index As Integer
         Index = LstMultipleSearch.SelectedIndex
         Refresh_MultipleSearch = True
@@ -562,6 +566,7 @@ Public Class GridMultipleSearch
     Public Sub CommandDown()
         Dim rv As DataRowView
         rv = LstMultipleSearch.SelectedItem
+        If rv Is Nothing Then Exit Sub
         Dim Index As Integer
         Index = LstMultipleSearch.SelectedIndex
         Refresh_MultipleSearch = True
